@@ -284,7 +284,7 @@ Partial Public Class CAcxFileConvertor
                 ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
 
                 strTemp = "HtLdEnthTS"
-                ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Enthalpy(QL), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kg_2_J_kg)))
+                ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Enthalpy(QT), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kg_2_J_kg)))
                 If TIN < TOUT Then          'Inlet = water
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, "-" & ATVApp.Arrays(strTemp).get_szValuesPureSI(vCount))
                 End If
@@ -527,7 +527,7 @@ Partial Public Class CAcxFileConvertor
                     ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
 
                     strTemp = "HtLdEnthTS"
-                    ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Enthalpy(QC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kg_2_J_kg)))    '2019 04 25
+                    ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Enthalpy(QC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kg_2_J_kg)))    '2019 04 25
                     If TIN < TOUT Then          'Inlet = water
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, "-" & ATVApp.Arrays(strTemp).get_szValuesPureSI(vCount))
                     End If
@@ -887,18 +887,18 @@ Partial Public Class CAcxFileConvertor
             End If
 
             If i_xt <> 0# Then
-                strTemp = "TubeWallThk   "
+                strTemp = "TubeWallThk"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_xt, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
             End If
 
             If i_xt <> 0# Then           'need another unit conversion function
                 strTemp = "arTubeWallThk"
-                ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_xt, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Arrays(strTemp).set_szValuesPureSI(1, unit_conversion.UnitConvert(i_xt, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
+                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
             End If
 
-            strTemp = "TubeLng   "
+            strTemp = "TubeLng"
             ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_L, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m_2_m)
             ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
 
@@ -915,7 +915,7 @@ Partial Public Class CAcxFileConvertor
             End If
 
             If i_ft <> 0# Then
-                strTemp = "FinThk   "
+                strTemp = "FinThk"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_ft, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
             End If
@@ -982,13 +982,13 @@ Partial Public Class CAcxFileConvertor
             If i_diain <> 0# Then
                 ' i_diain fills entry 1 of the nozzle array and i_diaout fills entry 2, each only
                 ' when nonzero.
-                strTemp = "NozActualODTS "
+                strTemp = "NozActualODTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(1, unit_conversion.UnitConvert(i_diain, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
                 ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
             End If
 
             If i_diaout <> 0# Then
-                strTemp = "NozActualODTS "
+                strTemp = "NozActualODTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(2, unit_conversion.UnitConvert(i_diaout, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
                 ATVApp.Arrays(strTemp).set_Source(2, ATVInterfacesVB.ATVDataSource.DS_UserInput)
             End If
@@ -1047,11 +1047,11 @@ Partial Public Class CAcxFileConvertor
             ATVApp.Arrays(strTemp).set_szValuesPureSI(1, CStr(unit_conversion.UnitConvert(dTempOT_1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)))
             ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
 
-            ' The outlet curve count and vapour fraction are written only when dSpHtVapOT_2 is
-            ' nonzero. Both outlet entries take their specific heat from dSpHtVapOT_2.
-            If dSpHtVapOT_2 <> 0# Then                          'OUTLET DRAIN TEMPERATURE
+            ' The outlet curve count and vapour fraction are written only when that entry's
+            ' specific heat is nonzero: entry 1 from dSpHtVapOT_1, entry 2 from dSpHtVapOT_2.
+            If dSpHtVapOT_1 <> 0# Then                          'OUTLET DRAIN TEMPERATURE
                 strTemp = "SpHtVapOT"
-                ATVApp.Arrays(strTemp).set_szValuesPureSI(1, CStr(unit_conversion.UnitConvert(dSpHtVapOT_2, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
+                ATVApp.Arrays(strTemp).set_szValuesPureSI(1, CStr(unit_conversion.UnitConvert(dSpHtVapOT_1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
                 ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
 
                 strTemp = "NumCurvOT"

@@ -311,11 +311,11 @@ Partial Public Class CStxFileConvertor
 
             'design temperatures
             xArrayName = "TempDsgnCS"
-            theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(dTempDsgnHS, ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K)
+            theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(dTempDsgnCS, ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K)
             theApp.Scalars(xArrayName).Source = ATVInterfacesVB.ATVDataSource.eSS
 
             xArrayName = "TempDsgnHS"
-            theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(dTempDsgnCS, ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K)
+            theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(dTempDsgnHS, ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K)
             theApp.Scalars(xArrayName).Source = ATVInterfacesVB.ATVDataSource.eSS
 
             'baffles
@@ -388,25 +388,25 @@ Partial Public Class CStxFileConvertor
                 xArrayName = "HTCSpecLiqHS"
                 ' The single coefficient HI is copied into the liquid, two-phase and vapour
                 ' scalars, so the same value applies in every phase on this side.
-                theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
+                theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrft2F_2_W_m2K)
                 theApp.Scalars(xArrayName).Source = ATVInterfacesVB.ATVDataSource.eSS
                 xArrayName = "HTCSpec2PhHS"
-                theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
+                theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrft2F_2_W_m2K)
                 theApp.Scalars(xArrayName).Source = ATVInterfacesVB.ATVDataSource.eSS
                 xArrayName = "HtcSpecVapHS"
-                theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
+                theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrft2F_2_W_m2K)
                 theApp.Scalars(xArrayName).Source = ATVInterfacesVB.ATVDataSource.eSS
             End If
             If ho <> 0 Then
                 ' The same single value, ho, fills all three phase scalars on this side.
                 xArrayName = "HTCSpecLiqCS"
-                theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
+                theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrft2F_2_W_m2K)
                 theApp.Scalars(xArrayName).Source = ATVInterfacesVB.ATVDataSource.eSS
                 xArrayName = "HTCSpec2PhCS"
-                theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
+                theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrft2F_2_W_m2K)
                 theApp.Scalars(xArrayName).Source = ATVInterfacesVB.ATVDataSource.eSS
                 xArrayName = "HTCSpecVapCS"
-                theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
+                theApp.Scalars(xArrayName).ValuePureSI = CUNIT.UnitConvert(ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrft2F_2_W_m2K)
                 theApp.Scalars(xArrayName).Source = ATVInterfacesVB.ATVDataSource.eSS
             End If
 

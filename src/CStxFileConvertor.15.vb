@@ -452,33 +452,32 @@ Partial Public Class CStxFileConvertor
 
             If HI <> 0.0 Then
                 ' The single value HI fills the liquid, two-phase and vapour fields on this side.
-                ' 1 Btu/(h·ft²·°F) is about 5.678 W/(m²·K).
                 FunName = "HTCSpecLiqHS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
-                                                       HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrft2F_2_W_m2K)
+                                                       HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
                 theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
                 FunName = "HTCSpec2PhHS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
-                                                       HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrft2F_2_W_m2K)
+                                                       HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
                 theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
                 FunName = "HtcSpecVapHS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
-                                                       HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrft2F_2_W_m2K)
+                                                       HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
                 theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
             End If
             ' ho fills all three cold-side fields the same way that HI fills the hot-side fields.
             If ho <> 0.0 Then
                 FunName = "HTCSpecLiqCS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
-                                                       ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrft2F_2_W_m2K)
+                                                       ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
                 theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
                 FunName = "HTCSpec2PhCS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
-                                                       ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrft2F_2_W_m2K)
+                                                       ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
                 theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
                 FunName = "HTCSpecVapCS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
-                                                       ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrft2F_2_W_m2K)
+                                                       ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
                 theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
             End If
 

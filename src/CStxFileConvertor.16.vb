@@ -115,7 +115,7 @@ Partial Public Class CStxFileConvertor
 
             strHtfsVariableName = "Heading"
             ObjApp.Arrays(strHtfsVariableName).szValuesPureSI(3) = _
-                "Service of unit:                       Our reference:" & String6
+                "Service of unit:                       Our reference:" & String7
             ObjApp.Arrays(strHtfsVariableName).Source(3, 1) = 1
 
             strHtfsVariableName = "Heading"

@@ -206,7 +206,7 @@ Partial Public Class CStxFileConvertor
     Private s_ver_3 As String
     Private ShellSideLaminarFlow As String
     Private s_ver_4 As String
-    Private TubesideCorrelation As Double
+    Private TubesideCorrelation As String
     Private KettleLiqLevel As Double
     Private TIN As Double
     Private units As Double
@@ -527,15 +527,16 @@ Partial Public Class CStxFileConvertor
     Public Function Delete_Repeated_Data_HotSide(ByRef ObjApp As Object, ByRef nTempIndex As Short, ByRef nTotalLeft As Short) As Boolean
         Dim nIndex As Short
         Dim strName As String
+        Dim nCount As Short = nTempIndex
 
         Delete_Repeated_Data_HotSide = False
         ' Any runtime error jumps to L0, so the function still returns True and nTotalLeft gets
         ' whatever count was reached.
         On Error GoTo L0
-        For nIndex = 2 To nTempIndex
-            ' The For bound is evaluated once on entry, but nTempIndex shrinks as duplicates are
+        For nIndex = 2 To nCount
+            ' The For bound is evaluated once on entry, but nCount shrinks as duplicates are
             ' removed, so this check stops the loop at the current count.
-            If (nIndex > nTempIndex) Then
+            If (nIndex > nCount) Then
                 Exit For
             End If
             strName = "TempHS"
@@ -546,20 +547,20 @@ Partial Public Class CStxFileConvertor
                 strName = "VapFrcHS"
                 If (ObjApp.Arrays(strName).szValuesPureSI(nIndex) = ObjApp.Arrays(strName).szValuesPureSI(nIndex - 1)) Then
                     ' The last argument is the number of points after nIndex.
-                    MoveOnePosition_HotSide(ObjApp, nIndex, nTempIndex - nIndex)
+                    MoveOnePosition_HotSide(ObjApp, nIndex, nCount - nIndex)
                     ' Stepping back re-checks the same position after the call, so runs of three
                     ' or more equal points are all removed.
                     nIndex = nIndex - 1
-                    nTempIndex = nTempIndex - 1
+                    nCount = nCount - 1
                 End If
             End If
         Next nIndex
 
 L0:
         Delete_Repeated_Data_HotSide = True
-        ' nTempIndex is ByRef, so the caller's count is also reduced by the number of points
-        ' removed.
-        nTotalLeft = nTempIndex
+        ' nCount is a local copy, so the caller's count still marks the old end for
+        ' ClearRedundantData_HotSide.
+        nTotalLeft = nCount
 
     End Function
 

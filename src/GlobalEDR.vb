@@ -159,7 +159,7 @@ Public Class GlobalEDR
     Public Const g_Unit_mm_2_m_Add As Double = 0
     Public Const g_Unit_m_2_m_Coef As Double = 1
     Public Const g_Unit_m_2_m_Add As Double = 0
-    Public Const g_Unit_fins_mm_2_fins_m_Coef As Double = 1
+    Public Const g_Unit_fins_mm_2_fins_m_Coef As Double = 1000
     Public Const g_Unit_fins_mm_2_fins_m_Add As Double = 0
     Public Const g_Unit_m_s_2_m_s_Coef As Double = 1
     Public Const g_Unit_m_s_2_m_s_Add As Double = 0
