@@ -13,6 +13,10 @@ Public Class CHtriFileConvertor
     ''' </summary>
     Dim m_filename_htri As String
     ''' <summary>
+    ''' The prefixes declared with xmlns: on the loaded document's root, for every XPath selection.
+    ''' </summary>
+    Dim m_nsManager As Xml.XmlNamespaceManager
+    ''' <summary>
     ''' This is 1 when the datasheet's unitSet is "SI" and 2 for any other value. It stays 0 until a
     ''' file has been read.
     ''' </summary>
@@ -22,6 +26,10 @@ Public Class CHtriFileConvertor
     ''' and returns False.
     ''' </summary>
     Dim m_objLogger As Object
+    ''' <summary>
+    ''' The English path's converter, read by ToSI.
+    ''' </summary>
+    Dim m_objConvert As CUnitConvertor
 
 
     Dim coldStreamName As String
@@ -417,6 +425,9 @@ Public Class CHtriFileConvertor
         ' exception reaches the caller.
         Dim HtriLogFileName As String = HtriFileName.Substring(0, tempLen - 3) + "log"
         Try
+            m_objLogger = New CFileLogger()
+            m_objLogger.OpenLogFile(HtriLogFileName)
+            m_filename_htri = HtriFileName
             If System.IO.File.Exists(HtriFileName) Then
                 Cursor.Current = Cursors.WaitCursor
                 ' A result of -1 returns before the output file is written.
@@ -432,9 +443,17 @@ Public Class CHtriFileConvertor
             ' errorMsg keeps whatever it held before, and the exception text is dropped.
             returnValue = -1
         Finally
-            ' This runs on every path, including the early Return, so the wait cursor is always
-            ' cleared.
+            ' This runs on every path, including the early Return, so the log is always written
+            ' and closed and the wait cursor is always cleared.
+            If errorMsg = "" Then
+                LogMainInformation(HtriFileName, EdrFileName)
+            Else
+                m_objLogger.AppendNewLine("Error:")
+                m_objLogger.AppendNewLine(errorMsg)
+            End If
             Cursor.Current = Cursors.Default
+            m_objLogger.CloseLogFile()
+            m_objLogger = Nothing
         End Try
         Return returnValue
     End Function
@@ -456,27 +475,27 @@ Public Class CHtriFileConvertor
         End If
         If coldStreamFlowRate <> 0 Then
             aspenId = "FlRaCS"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = coldStreamFlowRate
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(coldStreamFlowRate, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_hr_2_kg_s)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If coldStreamInPress <> 0 Then
             aspenId = "PresOperInCS"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = coldStreamInPress
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(coldStreamInPress, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If coldStreamOutPress <> 0 Then
             aspenId = "PresOperOutCS"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = coldStreamOutPress
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(coldStreamOutPress, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If coldStreamInTemp <> 0 Then
             aspenId = "TempInCS"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = coldStreamInTemp
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(coldStreamInTemp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If coldStreamOutTemp <> 0 Then
             aspenId = "TempOutCS"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = coldStreamOutTemp
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(coldStreamOutTemp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
 
@@ -498,27 +517,27 @@ Public Class CHtriFileConvertor
         End If
         If hotStreamFlowRate <> 0 Then
             aspenId = "FlRaHS"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = hotStreamFlowRate
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(hotStreamFlowRate, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_hr_2_kg_s)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If hotStreamInPress <> 0 Then
             aspenId = "PresOperInHS"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = hotStreamInPress
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(hotStreamInPress, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If hotStreamOutPress <> 0 Then
             aspenId = "PresOperOutHS"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = hotStreamOutPress
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(hotStreamOutPress, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If hotStreamInTemp <> 0 Then
             aspenId = "TempInHS"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = hotStreamInTemp
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(hotStreamInTemp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If hotStreamOutTemp <> 0 Then
             aspenId = "TempOutHS"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = hotStreamOutTemp
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(hotStreamOutTemp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
 
@@ -554,65 +573,7 @@ Public Class CHtriFileConvertor
             Dim objConvert As New CUnitConvertor
 
 
-            aspenId = "TascProgMode"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = 2
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
-
-
-            ' Process conditions are written first. The allowable pressure drop and fouling values
-            ' below depend on which side is hot.
-            saveProcessDetails(ObjApp)
-
-            ' Both branches below write PrDrAlloHS again, so the value that ends up in the file is
-            ' the one picked by hotSideType.
-            aspenId = "PrDrAlloHS"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = shellSide_AllowPressDrop
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
-
-            ' The test is exact and case-sensitive. Only "shell" puts the hot stream on the shell
-            ' side. Any other text, "Shell" included, takes the Else branch, which swaps the shell
-            ' and tube pressure drops and fouling resistances between the hot and cold items.
-            If hotSideType = "shell" Then
-                aspenId = "PrDrAlloHS"
-                ObjApp.Scalars.Item(aspenId).ValuePureSI = shellSide_AllowPressDrop
-                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
-
-                aspenId = "PrDrAlloCS"
-                ObjApp.Scalars.Item(aspenId).ValuePureSI = tubeSide_AllowPressDrop
-                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
-
-                aspenId = "FoulResHS"
-                ObjApp.Scalars.Item(aspenId).ValuePureSI = shellFoulingFactor
-                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
-
-                aspenId = "FoulResCS"
-                ObjApp.Scalars.Item(aspenId).ValuePureSI = tubeFoulingFactor
-                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
-            Else
-                aspenId = "PrDrAlloCS"
-                ObjApp.Scalars.Item(aspenId).ValuePureSI = shellSide_AllowPressDrop
-                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
-
-                aspenId = "PrDrAlloHS"
-                ObjApp.Scalars.Item(aspenId).ValuePureSI = tubeSide_AllowPressDrop
-                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
-
-                aspenId = "FoulResCS"
-                ObjApp.Scalars.Item(aspenId).ValuePureSI = shellFoulingFactor
-                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
-
-                aspenId = "FoulResHS"
-                ObjApp.Scalars.Item(aspenId).ValuePureSI = tubeFoulingFactor
-                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
-            End If
-
-            ' The cold stream comes first (index 0, CS items), then the hot stream (index 1, HS
-            ' items).
-            saveThermodynamicProps(ObjApp, 0)
-            saveThermodynamicProps(ObjApp, 1)
-
-
-            saveGeometryDetails(ObjApp)
+            saveCaseDetails(ObjApp, aspenId)
 
             ' This is reached only when every assignment above succeeded. Any exception skips the
             ' save, so this call writes no file.
@@ -633,6 +594,81 @@ Public Class CHtriFileConvertor
         Return returnValue
     End Function
 
+    ''' <summary>
+    ''' Writes every item of the case. On the SI path the values go in as read; on the English
+    ''' path ToSI converts each one first.
+    ''' </summary>
+    Private Sub saveCaseDetails(ByRef ObjApp As ATVDataServer.ATVApp, ByRef aspenId As String)
+        aspenId = "TascProgMode"
+        ObjApp.Scalars.Item(aspenId).ValuePureSI = 2
+        ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+
+
+        ' Process conditions are written first. The allowable pressure drop and fouling values
+        ' below depend on which side is hot.
+        saveProcessDetails(ObjApp)
+
+        ' Both branches below write PrDrAlloHS again, so the value that ends up in the file is
+        ' the one picked by hotSideType.
+        aspenId = "PrDrAlloHS"
+        ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(shellSide_AllowPressDrop, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
+        ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+
+        ' The test is exact and case-sensitive. Only "shell" puts the hot stream on the shell
+        ' side. Any other text, "Shell" included, takes the Else branch, which swaps the shell
+        ' and tube pressure drops and fouling resistances between the hot and cold items.
+        If hotSideType = "shell" Then
+            aspenId = "PrDrAlloHS"
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(shellSide_AllowPressDrop, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+
+            aspenId = "PrDrAlloCS"
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeSide_AllowPressDrop, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+
+            aspenId = "FoulResHS"
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(shellFoulingFactor, ENUM_UNIT_CONVERT_TYPE.enum_Unit_hrft2F_Btu_2_m2K_W)
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+
+            aspenId = "FoulResCS"
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeFoulingFactor, ENUM_UNIT_CONVERT_TYPE.enum_Unit_hrft2F_Btu_2_m2K_W)
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+        Else
+            aspenId = "PrDrAlloCS"
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(shellSide_AllowPressDrop, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+
+            aspenId = "PrDrAlloHS"
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeSide_AllowPressDrop, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+
+            aspenId = "FoulResCS"
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(shellFoulingFactor, ENUM_UNIT_CONVERT_TYPE.enum_Unit_hrft2F_Btu_2_m2K_W)
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+
+            aspenId = "FoulResHS"
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeFoulingFactor, ENUM_UNIT_CONVERT_TYPE.enum_Unit_hrft2F_Btu_2_m2K_W)
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+        End If
+
+        ' The cold stream comes first (index 0, CS items), then the hot stream (index 1, HS
+        ' items).
+        saveThermodynamicProps(ObjApp, 0)
+        saveThermodynamicProps(ObjApp, 1)
+
+
+        saveGeometryDetails(ObjApp)
+    End Sub
+
+    ''' <summary>
+    ''' Returns the value as read on the SI path, else converted to SI with the English path's
+    ''' CUnitConvertor.
+    ''' </summary>
+    Private Function ToSI(ByVal value As Double, ByVal convertType As ENUM_UNIT_CONVERT_TYPE) As Double
+        If m_unit = 1 Then Return value
+        Return m_objConvert.UnitConvert(value, convertType)
+    End Function
+
     Private Function SaveAsEdrFile_English(ByRef EdrFileName As String, ByRef errorMsg As String) As Integer
         'Objects
         Dim ObjApp As ATVDataServer.ATVApp
@@ -647,7 +683,9 @@ Public Class CHtriFileConvertor
             ObjApp = service1.LoadNewApp("Tasc", 1, 1)
 
             Dim objConvert As New CUnitConvertor
+            m_objConvert = objConvert
 
+            saveCaseDetails(ObjApp, aspenId)
 
             service1.SaveApp(EdrFileName, 0)
             errorMsg = ""
@@ -1036,145 +1074,145 @@ Public Class CHtriFileConvertor
         Dim aString As String
 
         aString = "/shellTubeExchangerDataSheet/eqHx:shellTubeHeatExchangerUnit"
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:totalNumberTube")
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:totalNumberTube", m_nsManager)
         ' Val reads only the leading number and ignores the rest, so "12 tubes" gives 12 and text
         ' with no leading digits gives 0. Val always uses "." as the decimal point. CShort then
         ' rounds to a whole number and throws above 32767. A missing element leaves childNode as
-        ' Nothing, so .Text throws and reading stops.
-        totalNumTubes = CShort(Val(childNode.Text))
+        ' Nothing, so .InnerText throws and reading stops.
+        totalNumTubes = CShort(Val(childNode.InnerText))
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tube/eqHx:straightLength")
-        totalStraightLength = Val(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tube/eqHx:straightLength", m_nsManager)
+        totalStraightLength = Val(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tube/eqHx:externalCharacteristic/eqHx:tubeExternalCharacteristicType")
-        tubeExtChar = childNode.Text
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tube/eqHx:externalCharacteristic/eqHx:tubeExternalCharacteristicType", m_nsManager)
+        tubeExtChar = childNode.InnerText
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tube/eq:shape/eq:shapeItem/etl:outsideDiameter")
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tube/eq:shape/eq:shapeItem/etl:outsideDiameter", m_nsManager)
         ' Unlike Val, CDbl follows the current culture's decimal separator and throws on empty or
         ' non-numeric text. Every element read this way is therefore required and must be a plain
         ' number.
-        tubeOutDia = CDbl(childNode.Text)
+        tubeOutDia = CDbl(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tube/eq:shape/eq:shapeItem/etl:thickness")
-        tubeThickness = CDbl(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tube/eq:shape/eq:shapeItem/etl:thickness", m_nsManager)
+        tubeThickness = CDbl(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tube/eqHx:tubePitchRatio")
-        tubePitchRatio = CDbl(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tube/eqHx:tubePitchRatio", m_nsManager)
+        tubePitchRatio = CDbl(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tubeSheet/eqHx:tubePattern")
-        tubePattern = childNode.Text
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tubeSheet/eqHx:tubePattern", m_nsManager)
+        tubePattern = childNode.InnerText
         childNode = Nothing
-        childNodes = xDoc.SelectNodes(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:end")
+        childNodes = xDoc.SelectNodes(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:end", m_nsManager)
         For Each childNode In childNodes
             ' The first child of each end element is its position and the last child is its type.
             ' Only the exact text "Front" counts as the front end. Every other end is taken as the
             ' rear, and with several rear ends the last one read wins.
-            If childNode.firstChild.Text = "Front" Then
-                frontEndType = childNode.lastChild.Text
+            If childNode.firstChild.InnerText = "Front" Then
+                frontEndType = childNode.lastChild.InnerText
             Else
-                rearEndType = childNode.lastChild.Text
+                rearEndType = childNode.lastChild.InnerText
             End If
         Next
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:shell/eqHx:temaShellType")
-        shellType = childNode.Text
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:shell/eqHx:temaShellType", m_nsManager)
+        shellType = childNode.InnerText
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eq:shape/eq:inclinationAngle")
+        childNode = xDoc.SelectSingleNode(aString & "/eq:shape/eq:inclinationAngle", m_nsManager)
         ' Only the exact texts "0" and "90" set a position. Any other angle, "0.0" included,
         ' leaves exchangerPos as it was, and ExchPosi is skipped on save while it is still empty.
-        If childNode.Text = "0" Then exchangerPos = "Horizontal"
-        If childNode.Text = "90" Then exchangerPos = "Vertical"
+        If childNode.InnerText = "0" Then exchangerPos = "Horizontal"
+        If childNode.InnerText = "90" Then exchangerPos = "Vertical"
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:flowDirection")
-        flowDir = childNode.Text
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:flowDirection", m_nsManager)
+        flowDir = childNode.InnerText
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:shell/etl:insideDiameter")
-        shellInDia = CDbl(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:shell/etl:insideDiameter", m_nsManager)
+        shellInDia = CDbl(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tubeSheet/eqHx:tubesheetType")
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tubeSheet/eqHx:tubesheetType", m_nsManager)
         ' "Single" is renamed "Normal" so that the "Normal" test in saveGeometryDetails maps it to
         ' code 1. Other texts pass through unchanged and are matched there by substring.
-        If childNode.Text = "Single" Then
+        If childNode.InnerText = "Single" Then
             tubeSheetType = "Normal"
         Else
-            tubeSheetType = childNode.Text
+            tubeSheetType = childNode.InnerText
         End If
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tubeSheet/etl:thickness")
-        tubeSheetThickness = CDbl(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tubeSheet/etl:thickness", m_nsManager)
+        tubeSheetThickness = CDbl(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:crossBaffleRegion/eqHx:crossBaffleType")
-        baffleType = childNode.Text
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:crossBaffleRegion/eqHx:crossBaffleType", m_nsManager)
+        baffleType = childNode.InnerText
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:crossBaffleRegion/eqHx:cut1HeightDiameterPercent")
-        baffleCutHeightDiameterPercent = CDbl(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:crossBaffleRegion/eqHx:cut1HeightDiameterPercent", m_nsManager)
+        baffleCutHeightDiameterPercent = CDbl(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:crossBaffleRegion/eqHx:thickness")
-        baffleThickness = CDbl(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:crossBaffleRegion/eqHx:thickness", m_nsManager)
+        baffleThickness = CDbl(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:crossBaffleRegion/eqHx:spacing")
-        baffleSpacing = CDbl(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:crossBaffleRegion/eqHx:spacing", m_nsManager)
+        baffleSpacing = CDbl(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:inletBaffleSpacing")
-        inletBaffleSpacing = CDbl(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:inletBaffleSpacing", m_nsManager)
+        inletBaffleSpacing = CDbl(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:crossBaffleRegion/eqHx:shellBaffleClearance")
-        shellBaffleClearance = CDbl(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:crossBaffleRegion/eqHx:shellBaffleClearance", m_nsManager)
+        shellBaffleClearance = CDbl(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:crossBaffleRegion/eqHx:tubeBaffleClearance")
-        tubeBaffleClearance = CDbl(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:crossBaffleRegion/eqHx:tubeBaffleClearance", m_nsManager)
+        tubeBaffleClearance = CDbl(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:numberTubePassPerShell")
-        numberTubePassPerShell = CShort(Val(childNode.Text))
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:numberTubePassPerShell", m_nsManager)
+        numberTubePassPerShell = CShort(Val(childNode.InnerText))
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tubeSheet/eqHx:tubePassLayout")
-        tubePassLayout = childNode.Text
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tubeSheet/eqHx:tubePassLayout", m_nsManager)
+        tubePassLayout = childNode.InnerText
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:numberSealStripPair")
-        numberSealStripPair = CShort(Val(childNode.Text))
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:numberSealStripPair", m_nsManager)
+        numberSealStripPair = CShort(Val(childNode.InnerText))
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tubeSheet/eqHx:numberTubeRemovalTieRod")
-        numberTubeRemovalTieRod = CShort(Val(childNode.Text))
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:bundle/eqHx:tubeSheet/eqHx:numberTubeRemovalTieRod", m_nsManager)
+        numberTubeRemovalTieRod = CShort(Val(childNode.InnerText))
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[0]/eq:endDescription/eq:endConnectionItem/eq:shape/eq:shapeItem/etl:insideDiameter")
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[1]/eq:endDescription/eq:endConnectionItem/eq:shape/eq:shapeItem/etl:insideDiameter", m_nsManager)
         ' Nozzle elements are optional. A missing one leaves the field at its earlier value, which
-        ' is 0 on a fresh instance and is then skipped on save. Indexes 0-2 are read as shell
-        ' inlet, outlet and drain, and 3-5 as tube inlet, outlet and drain.
-        If Not childNode Is Nothing Then shellInletNozzleInDia = Val(childNode.Text)
+        ' is 0 on a fresh instance and is then skipped on save. XPath positions count from 1:
+        ' 1-3 are read as shell inlet, outlet and drain, and 4-6 as tube inlet, outlet and drain.
+        If Not childNode Is Nothing Then shellInletNozzleInDia = Val(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[1]/eq:endDescription/eq:endConnectionItem/eq:shape/eq:shapeItem/etl:insideDiameter")
-        If Not childNode Is Nothing Then shellOutletNozzleInDia = Val(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[2]/eq:endDescription/eq:endConnectionItem/eq:shape/eq:shapeItem/etl:insideDiameter", m_nsManager)
+        If Not childNode Is Nothing Then shellOutletNozzleInDia = Val(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[2]/eq:endDescription/eq:endConnectionItem/eq:shape/eq:shapeItem/etl:insideDiameter")
-        If Not childNode Is Nothing Then shellDrainNozzleInDia = Val(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[3]/eq:endDescription/eq:endConnectionItem/eq:shape/eq:shapeItem/etl:insideDiameter", m_nsManager)
+        If Not childNode Is Nothing Then shellDrainNozzleInDia = Val(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[3]/eq:endDescription/eq:endConnectionItem/eq:shape/eq:shapeItem/etl:insideDiameter")
-        If Not childNode Is Nothing Then tubeInletNozzleInDia = Val(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[4]/eq:endDescription/eq:endConnectionItem/eq:shape/eq:shapeItem/etl:insideDiameter", m_nsManager)
+        If Not childNode Is Nothing Then tubeInletNozzleInDia = Val(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[4]/eq:endDescription/eq:endConnectionItem/eq:shape/eq:shapeItem/etl:insideDiameter")
-        If Not childNode Is Nothing Then tubeOutletNozzleInDia = Val(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[5]/eq:endDescription/eq:endConnectionItem/eq:shape/eq:shapeItem/etl:insideDiameter", m_nsManager)
+        If Not childNode Is Nothing Then tubeOutletNozzleInDia = Val(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[5]/eq:endDescription/eq:endConnectionItem/eq:shape/eq:shapeItem/etl:insideDiameter")
-        If Not childNode Is Nothing Then tubeDrainNozzleInDia = Val(childNode.Text)
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[6]/eq:endDescription/eq:endConnectionItem/eq:shape/eq:shapeItem/etl:insideDiameter", m_nsManager)
+        If Not childNode Is Nothing Then tubeDrainNozzleInDia = Val(childNode.InnerText)
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[0]/eq:numberAtPosition")
-        If Not childNode Is Nothing Then shellInletNozzleNumber = CShort(Val(childNode.Text))
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[1]/eq:numberAtPosition", m_nsManager)
+        If Not childNode Is Nothing Then shellInletNozzleNumber = CShort(Val(childNode.InnerText))
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[1]/eq:numberAtPosition")
-        If Not childNode Is Nothing Then shellOutletNozzleNumber = CShort(Val(childNode.Text))
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[2]/eq:numberAtPosition", m_nsManager)
+        If Not childNode Is Nothing Then shellOutletNozzleNumber = CShort(Val(childNode.InnerText))
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[2]/eq:numberAtPosition")
-        If Not childNode Is Nothing Then shellDrainNozzleNumber = CShort(Val(childNode.Text))
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[3]/eq:numberAtPosition", m_nsManager)
+        If Not childNode Is Nothing Then shellDrainNozzleNumber = CShort(Val(childNode.InnerText))
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[3]/eq:numberAtPosition")
-        If Not childNode Is Nothing Then tubeInletNozzleNumber = CShort(Val(childNode.Text))
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[4]/eq:numberAtPosition", m_nsManager)
+        If Not childNode Is Nothing Then tubeInletNozzleNumber = CShort(Val(childNode.InnerText))
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[4]/eq:numberAtPosition")
-        If Not childNode Is Nothing Then tubeOutletNozzleNumber = CShort(Val(childNode.Text))
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[5]/eq:numberAtPosition", m_nsManager)
+        If Not childNode Is Nothing Then tubeOutletNozzleNumber = CShort(Val(childNode.InnerText))
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[5]/eq:numberAtPosition")
-        If Not childNode Is Nothing Then tubeDrainNozzleNumber = CShort(Val(childNode.Text))
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[6]/eq:numberAtPosition", m_nsManager)
+        If Not childNode Is Nothing Then tubeDrainNozzleNumber = CShort(Val(childNode.InnerText))
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[0]/eqHx:impingementProtection")
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[1]/eqHx:impingementProtection", m_nsManager)
         ' The element merely being present marks the nozzle as protected, whatever it contains.
         If Not childNode Is Nothing Then
             impingementProtection(0) = True
@@ -1183,34 +1221,34 @@ Public Class CHtriFileConvertor
         End If
         childNode = Nothing
         '**********
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[0]/eqHx:impingementProtection/eqHx:nozzleImpingementProtectionType")
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[1]/eqHx:impingementProtection/eqHx:nozzleImpingementProtectionType", m_nsManager)
         ' With no type element, the entry keeps the value left from any earlier read on this
         ' instance.
         If Not childNode Is Nothing Then
-            impingementProtectionType(0) = childNode.Text
+            impingementProtectionType(0) = childNode.InnerText
         End If
         childNode = Nothing
         ' Diameter and thickness are read only when the type is exactly "CircularPlate".
         ' saveGeometryDetails instead looks for "circular" anywhere in the text, in any case.
         If impingementProtectionType(0) = "CircularPlate" Then
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[0]/eqHx:impingementProtection/eqHx:shape/eqHx:circular/etl:outsideDiameter")
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[1]/eqHx:impingementProtection/eqHx:shape/eqHx:circular/etl:outsideDiameter", m_nsManager)
             If Not childNode Is Nothing Then
-                impingementProtectionOutDia(0) = CDbl(childNode.Text)
+                impingementProtectionOutDia(0) = CDbl(childNode.InnerText)
             End If
             childNode = Nothing
         End If
         '**********
         childNode = Nothing
         If impingementProtectionType(0) = "CircularPlate" Then
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[0]/eqHx:impingementProtection/eqHx:shape/eqHx:circular/etl:thickness")
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[1]/eqHx:impingementProtection/eqHx:shape/eqHx:circular/etl:thickness", m_nsManager)
             If Not childNode Is Nothing Then
-                impingementProtectionThickness(0) = CDbl(childNode.Text)
+                impingementProtectionThickness(0) = CDbl(childNode.InnerText)
             End If
             childNode = Nothing
         End If
         childNode = Nothing
         '**********
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[1]/eqHx:impingementProtection")
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[2]/eqHx:impingementProtection", m_nsManager)
         If Not childNode Is Nothing Then
             impingementProtection(1) = True
         Else
@@ -1218,30 +1256,30 @@ Public Class CHtriFileConvertor
         End If
         childNode = Nothing
         '**********
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[1]/eqHx:impingementProtection/eqHx:nozzleImpingementProtectionType")
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[2]/eqHx:impingementProtection/eqHx:nozzleImpingementProtectionType", m_nsManager)
         If Not childNode Is Nothing Then
-            impingementProtectionType(1) = childNode.Text
+            impingementProtectionType(1) = childNode.InnerText
         End If
         childNode = Nothing
         If impingementProtectionType(1) = "CircularPlate" Then
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[1]/eqHx:impingementProtection/eqHx:shape/eqHx:circular/etl:outsideDiameter")
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[2]/eqHx:impingementProtection/eqHx:shape/eqHx:circular/etl:outsideDiameter", m_nsManager)
             If Not childNode Is Nothing Then
-                impingementProtectionOutDia(1) = CDbl(childNode.Text)
+                impingementProtectionOutDia(1) = CDbl(childNode.InnerText)
             End If
             childNode = Nothing
         End If
         '**********
         childNode = Nothing
         If impingementProtectionType(1) = "CircularPlate" Then
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[1]/eqHx:impingementProtection/eqHx:shape/eqHx:circular/etl:thickness")
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[2]/eqHx:impingementProtection/eqHx:shape/eqHx:circular/etl:thickness", m_nsManager)
             If Not childNode Is Nothing Then
-                impingementProtectionThickness(1) = CDbl(childNode.Text)
+                impingementProtectionThickness(1) = CDbl(childNode.InnerText)
             End If
             childNode = Nothing
         End If
         childNode = Nothing
         '**********
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[2]/eqHx:impingementProtection")
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[3]/eqHx:impingementProtection", m_nsManager)
         If Not childNode Is Nothing Then
             impingementProtection(2) = True
         Else
@@ -1249,24 +1287,24 @@ Public Class CHtriFileConvertor
         End If
         childNode = Nothing
         '**********
-        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[2]/eqHx:impingementProtection/eqHx:nozzleImpingementProtectionType")
+        childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[3]/eqHx:impingementProtection/eqHx:nozzleImpingementProtectionType", m_nsManager)
         If Not childNode Is Nothing Then
-            impingementProtectionType(2) = childNode.Text
+            impingementProtectionType(2) = childNode.InnerText
         End If
         childNode = Nothing
         If impingementProtectionType(2) = "CircularPlate" Then
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[2]/eqHx:impingementProtection/eqHx:shape/eqHx:circular/etl:outsideDiameter")
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[3]/eqHx:impingementProtection/eqHx:shape/eqHx:circular/etl:outsideDiameter", m_nsManager)
             If Not childNode Is Nothing Then
-                impingementProtectionOutDia(2) = CDbl(childNode.Text)
+                impingementProtectionOutDia(2) = CDbl(childNode.InnerText)
             End If
             childNode = Nothing
         End If
         '**********
         childNode = Nothing
         If impingementProtectionType(2) = "CircularPlate" Then
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[2]/eqHx:impingementProtection/eqHx:shape/eqHx:circular/etl:thickness")
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellTubeExchangerAssembly/eqHx:exchangerNozzle[3]/eqHx:impingementProtection/eqHx:shape/eqHx:circular/etl:thickness", m_nsManager)
             If Not childNode Is Nothing Then
-                impingementProtectionThickness(2) = CDbl(childNode.Text)
+                impingementProtectionThickness(2) = CDbl(childNode.InnerText)
             End If
             childNode = Nothing
         End If
@@ -1277,14 +1315,22 @@ Public Class CHtriFileConvertor
         Dim xDoc As New Xml.XmlDocument
         Dim childNode As Object
         Dim aString As String
+        Dim readFlag As String = "xml document"
+        Dim ErrorCheck As Integer = 0
         Try
             ' With no resolver set, Load does not fetch external DTDs or entities named in the
             ' file.
             xDoc.XmlResolver = Nothing
             xDoc.Load(m_filename_htri)
+            m_nsManager = New Xml.XmlNamespaceManager(xDoc.NameTable)
+            For Each attr As Xml.XmlAttribute In xDoc.DocumentElement.Attributes
+                If attr.Prefix = "xmlns" Then m_nsManager.AddNamespace(attr.LocalName, attr.Value)
+            Next
+
+            readFlag = "unitSet"
 
             'Return unit set
-            childNode = xDoc.SelectSingleNode("/shellTubeExchangerDataSheet")
+            childNode = xDoc.SelectSingleNode("/shellTubeExchangerDataSheet", m_nsManager)
             ' m_unit becomes 1 only when unitSet is exactly "SI". Every other value selects the
             ' English path in SaveAsEdrFile. A missing attribute throws here and ends the read.
             If CType(childNode.getAttributeNode("unitSet"), Xml.XmlAttribute).Value = "SI" Then
@@ -1295,7 +1341,9 @@ Public Class CHtriFileConvertor
 
             ' The order is process conditions, property tables (cold, then hot), design data, then
             ' geometry. A failure in an earlier step leaves every later group unread.
+            readFlag = "process conditions"
             Call readProcessDetails(xDoc)
+            readFlag = "property tables"
 
             ' strm_index is declared ByRef As Object, so the index travels in an Object variable.
             ' Here 0 selects the cold table and 1 the hot one.
@@ -1304,71 +1352,76 @@ Public Class CHtriFileConvertor
             Call readThermodynamicProps(xDoc, tmpObject)
             tmpObject = 1
             Call readThermodynamicProps(xDoc, tmpObject)
+            readFlag = "design data"
             aString = "/shellTubeExchangerDataSheet/eqHx:shellTubeHeatExchangerUnit"
-            childNode = xDoc.SelectSingleNode(aString & "/eq:materialUtilityService/eq:materialUtilityServiceType")
-            mtrlUtilServType = childNode.Text
+            childNode = xDoc.SelectSingleNode(aString & "/eq:materialUtilityService/eq:materialUtilityServiceType", m_nsManager)
+            mtrlUtilServType = childNode.InnerText
             childNode = Nothing
             ' This is kept as raw text. SaveAsEdrFile_SI compares it with "shell" to decide which
             ' side is hot.
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:hotSide/eqHx:sideType")
-            hotSideType = childNode.Text
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:hotSide/eqHx:sideType", m_nsManager)
+            hotSideType = childNode.InnerText
             childNode = Nothing
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:effectiveMTD")
-            effectiveMTD = CDbl(childNode.Text)
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:effectiveMTD", m_nsManager)
+            effectiveMTD = CDbl(childNode.InnerText)
             childNode = Nothing
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:mtdCorrection")
-            mtdCorrection = CDbl(childNode.Text)
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:mtdCorrection", m_nsManager)
+            mtdCorrection = CDbl(childNode.InnerText)
             childNode = Nothing
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellFoulingFactor")
-            shellFoulingFactor = CDbl(childNode.Text)
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:shellFoulingFactor", m_nsManager)
+            shellFoulingFactor = CDbl(childNode.InnerText)
             childNode = Nothing
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:tubeFoulingFactor")
-            tubeFoulingFactor = CDbl(childNode.Text)
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:tubeFoulingFactor", m_nsManager)
+            tubeFoulingFactor = CDbl(childNode.InnerText)
             childNode = Nothing
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:shellSide/eqHx:allowablePressureDrop")
-            shellSide_AllowPressDrop = CDbl(childNode.Text)
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:shellSide/eqHx:allowablePressureDrop", m_nsManager)
+            shellSide_AllowPressDrop = CDbl(childNode.InnerText)
             childNode = Nothing
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:shellSide/eqHx:designP")
-            shellSide_designP = CDbl(childNode.Text)
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:shellSide/eqHx:designP", m_nsManager)
+            shellSide_designP = CDbl(childNode.InnerText)
             childNode = Nothing
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:shellSide/eqHx:fluidVolume")
-            shellSide_fluidVol = CDbl(childNode.Text)
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:shellSide/eqHx:fluidVolume", m_nsManager)
+            shellSide_fluidVol = CDbl(childNode.InnerText)
             childNode = Nothing
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:shellSide/eqHx:maxWallT")
-            shellSide_maxWallT = CDbl(childNode.Text)
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:shellSide/eqHx:maxWallT", m_nsManager)
+            shellSide_maxWallT = CDbl(childNode.InnerText)
             childNode = Nothing
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:shellSide/eqHx:minWallT")
-            shellSide_minWallT = CDbl(childNode.Text)
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:shellSide/eqHx:minWallT", m_nsManager)
+            shellSide_minWallT = CDbl(childNode.InnerText)
             childNode = Nothing
             '*****
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:tubeSide/eqHx:allowablePressureDrop")
-            tubeSide_AllowPressDrop = CDbl(childNode.Text)
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:tubeSide/eqHx:allowablePressureDrop", m_nsManager)
+            tubeSide_AllowPressDrop = CDbl(childNode.InnerText)
             childNode = Nothing
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:tubeSide/eqHx:designP")
-            tubeSide_designP = CDbl(childNode.Text)
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:tubeSide/eqHx:designP", m_nsManager)
+            tubeSide_designP = CDbl(childNode.InnerText)
             childNode = Nothing
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:tubeSide/eqHx:fluidVolume")
-            tubeSide_fluidVol = CDbl(childNode.Text)
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:tubeSide/eqHx:fluidVolume", m_nsManager)
+            tubeSide_fluidVol = CDbl(childNode.InnerText)
             childNode = Nothing
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:tubeSide/eqHx:maxWallT")
-            tubeSide_maxWallT = CDbl(childNode.Text)
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:tubeSide/eqHx:maxWallT", m_nsManager)
+            tubeSide_maxWallT = CDbl(childNode.InnerText)
             childNode = Nothing
-            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:tubeSide/eqHx:minWallT")
-            tubeSide_minWallT = CDbl(childNode.Text)
+            childNode = xDoc.SelectSingleNode(aString & "/eqHx:design/eqHx:tubeSide/eqHx:minWallT", m_nsManager)
+            tubeSide_minWallT = CDbl(childNode.InnerText)
             childNode = Nothing
             ' Geometry is read last. An exception anywhere in this method stops reading at that
-            ' point and is absorbed by the Catch below. Fields not yet reached keep whatever
+            ' point and returns -1 with the group being read. Fields not yet reached keep whatever
             ' values they held before this call.
+            readFlag = "geometry"
             Call readGeometryDetails(xDoc)
+            errorMsg = ""
         Catch ex As Exception
-
+            ErrorCheck = -1
+            errorMsg = "error happened when reading the data ( " & readFlag & " ) from " & m_filename_htri & ": " & ex.Message
         Finally
             xDoc = Nothing
         End Try
+        Return ErrorCheck
     End Function
     ''' <summary>
-    ''' Cold-stream conditions come from materialStream positions [0] and [1], and hot-stream
-    ''' conditions from [2] and [3]. A missing node leaves its field unchanged. A present node with
+    ''' Cold-stream conditions come from materialStream positions [1] and [2], and hot-stream
+    ''' conditions from [3] and [4], XPath counting from 1. A missing node leaves its field unchanged. A present node with
     ''' non-numeric text throws in CDbl.
     ''' </summary>
     Private Sub readProcessDetails(ByRef xDoc As Xml.XmlDocument)
@@ -1376,29 +1429,29 @@ Public Class CHtriFileConvertor
         Dim aString As String
 
         aString = "/shellTubeExchangerDataSheet"
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[0]/objb:name")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[1]/objb:name", m_nsManager)
         If Not childNode Is Nothing Then
             coldStreamName = childNode.InnerText
         End If
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[0]/uo:materialFlow")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[1]/uo:materialFlow", m_nsManager)
         If Not childNode Is Nothing Then
             ' The flow value is taken from the first child of materialFlow.
             coldStreamFlowRate = CDbl(childNode.FirstChild.InnerText)
         End If
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[0]/mtrl:materialProperty/mtrl:property/mtrl:p")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[1]/mtrl:materialProperty/mtrl:property/mtrl:p", m_nsManager)
         If Not childNode Is Nothing Then
             coldStreamInPress = CDbl(childNode.InnerText)
         End If
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[0]/mtrl:materialProperty/mtrl:property/mtrl:t")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[1]/mtrl:materialProperty/mtrl:property/mtrl:t", m_nsManager)
         If Not childNode Is Nothing Then
             coldStreamInTemp = CDbl(childNode.InnerText)
         End If
         childNode = Nothing
 
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[0]/mtrl:materialProperty/mtrl:property/mtrl:context/mtrl:phaseReference")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[1]/mtrl:materialProperty/mtrl:property/mtrl:context/mtrl:phaseReference", m_nsManager)
         If Not childNode Is Nothing Then
             ' The fraction is stored only when the phase reference is exactly "Vapor". Its value
             ' is the first child of the property element two levels up. With any other phase
@@ -1411,17 +1464,17 @@ Public Class CHtriFileConvertor
 
         childNode = Nothing
 
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[1]/mtrl:materialProperty/mtrl:property/mtrl:p")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[2]/mtrl:materialProperty/mtrl:property/mtrl:p", m_nsManager)
         If Not childNode Is Nothing Then
             coldStreamOutPress = CDbl(childNode.InnerText)
         End If
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[1]/mtrl:materialProperty/mtrl:property/mtrl:t")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[2]/mtrl:materialProperty/mtrl:property/mtrl:t", m_nsManager)
         If Not childNode Is Nothing Then
             coldStreamOutTemp = CDbl(childNode.InnerText)
         End If
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[1]/mtrl:materialProperty/mtrl:property/mtrl:context/mtrl:phaseReference")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[2]/mtrl:materialProperty/mtrl:property/mtrl:context/mtrl:phaseReference", m_nsManager)
         If Not childNode Is Nothing Then
             If childNode.InnerText = "Vapor" Then
                 coldStreamOutPhaseFrac = CDbl(childNode.ParentNode.ParentNode.FirstChild.InnerText)
@@ -1429,44 +1482,44 @@ Public Class CHtriFileConvertor
         End If
         childNode = Nothing
 
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[2]/objb:name")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[3]/objb:name", m_nsManager)
         If Not childNode Is Nothing Then
             hotStreamName = childNode.InnerText
         End If
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[2]/uo:materialFlow")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[3]/uo:materialFlow", m_nsManager)
         If Not childNode Is Nothing Then
             hotStreamFlowRate = CDbl(childNode.FirstChild.InnerText)
         End If
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[2]/mtrl:materialProperty/mtrl:property/mtrl:p")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[3]/mtrl:materialProperty/mtrl:property/mtrl:p", m_nsManager)
         If Not childNode Is Nothing Then
             hotStreamInPress = CDbl(childNode.InnerText)
         End If
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[2]/mtrl:materialProperty/mtrl:property/mtrl:t")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[3]/mtrl:materialProperty/mtrl:property/mtrl:t", m_nsManager)
         If Not childNode Is Nothing Then
             hotStreamInTemp = CDbl(childNode.InnerText)
         End If
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[2]/mtrl:materialProperty/mtrl:property/mtrl:context/mtrl:phaseReference")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[3]/mtrl:materialProperty/mtrl:property/mtrl:context/mtrl:phaseReference", m_nsManager)
         If Not childNode Is Nothing Then
             If childNode.InnerText = "Vapor" Then
                 hotStreamInPhaseFrac = CDbl(childNode.ParentNode.ParentNode.FirstChild.InnerText)
             End If
         End If
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[3]/mtrl:materialProperty/mtrl:property/mtrl:p")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[4]/mtrl:materialProperty/mtrl:property/mtrl:p", m_nsManager)
         If Not childNode Is Nothing Then
             hotStreamOutPress = CDbl(childNode.InnerText)
         End If
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[3]/mtrl:materialProperty/mtrl:property/mtrl:t")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[4]/mtrl:materialProperty/mtrl:property/mtrl:t", m_nsManager)
         If Not childNode Is Nothing Then
             hotStreamOutTemp = CDbl(childNode.InnerText)
         End If
         childNode = Nothing
-        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[3]/mtrl:materialProperty/mtrl:property/mtrl:context/mtrl:phaseReference")
+        childNode = xDoc.SelectSingleNode(aString & "/uo:materialStream[4]/mtrl:materialProperty/mtrl:property/mtrl:context/mtrl:phaseReference", m_nsManager)
         If Not childNode Is Nothing Then
             If childNode.InnerText = "Vapor" Then
                 hotStreamOutPhaseFrac = CDbl(childNode.ParentNode.ParentNode.FirstChild.InnerText)
@@ -1487,9 +1540,9 @@ Public Class CHtriFileConvertor
         ' second table, which saveThermodynamicProps writes to the hot-side items. XPath positions
         ' here count from 1.
         If strm_index = 0 Then
-            childNodes = xDoc.SelectNodes("/shellTubeExchangerDataSheet/thmo:propertyDataTable[1]/thmo:propertyTable/thmo:row/thmo:cell")
+            childNodes = xDoc.SelectNodes("/shellTubeExchangerDataSheet/thmo:propertyDataTable[1]/thmo:propertyTable/thmo:row/thmo:cell", m_nsManager)
         Else
-            childNodes = xDoc.SelectNodes("/shellTubeExchangerDataSheet/thmo:propertyDataTable[2]/thmo:propertyTable/thmo:row/thmo:cell")
+            childNodes = xDoc.SelectNodes("/shellTubeExchangerDataSheet/thmo:propertyDataTable[2]/thmo:propertyTable/thmo:row/thmo:cell", m_nsManager)
         End If
 
         For Each childNode In childNodes
@@ -1594,7 +1647,7 @@ Public Class CHtriFileConvertor
         'Tube Details
         If totalStraightLength <> 0 Then
             aspenId = "TubeLng"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = totalStraightLength
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(totalStraightLength, ENUM_UNIT_CONVERT_TYPE.enum_Unit_ft_2_m)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If totalNumTubes <> 0 Then
@@ -1613,19 +1666,19 @@ Public Class CHtriFileConvertor
         End If
         If tubeOutDia <> 0 Then
             aspenId = "TubeOD"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = tubeOutDia
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeOutDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If tubeThickness <> 0 Then
             aspenId = "TubeWallThk"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = tubeThickness
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeThickness, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If tubePitchRatio <> 0 Then
             aspenId = "TubePitch"
             ' Pitch is written as a length, the ratio times the tube OD. For example, 1.25 x 0.019
             ' = 0.02375. If no OD was read, the pitch written is 0.
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = tubePitchRatio * tubeOutDia
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubePitchRatio * tubeOutDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If tubePattern <> "" Then
@@ -1736,7 +1789,7 @@ Public Class CHtriFileConvertor
         End If
         If shellInDia <> 0 Then
             aspenId = "ShlID"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = shellInDia
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(shellInDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If tubeSheetType <> "" Then
@@ -1761,10 +1814,10 @@ Public Class CHtriFileConvertor
         ' Only one thickness is read, so the front and rear tubesheets get the same value.
         If tubeSheetThickness <> 0 Then
             aspenId = "TshFrThk"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = tubeSheetThickness
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeSheetThickness, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
             aspenId = "TshReThk"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = tubeSheetThickness
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeSheetThickness, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If baffleType <> "" Then
@@ -1796,27 +1849,27 @@ Public Class CHtriFileConvertor
         End If
         If baffleThickness <> 0 Then
             aspenId = "BafThk"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = baffleThickness
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(baffleThickness, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If baffleSpacing <> 0 Then
             aspenId = "BafSpcCC"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = baffleSpacing
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(baffleSpacing, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If inletBaffleSpacing <> 0 Then
             aspenId = "BafSpcIn"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = inletBaffleSpacing
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(inletBaffleSpacing, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If shellBaffleClearance <> 0 Then
             aspenId = "ClrBafShl"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = shellBaffleClearance
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(shellBaffleClearance, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If tubeBaffleClearance <> 0 Then
             aspenId = "ClrBafTube"
-            ObjApp.Scalars.Item(aspenId).ValuePureSI = tubeBaffleClearance
+            ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeBaffleClearance, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If numberTubePassPerShell <> 0 Then
@@ -1852,32 +1905,32 @@ Public Class CHtriFileConvertor
             aspenId = "NozActualIDSS"
             ' The target nozzle arrays are 1-based: 1 is inlet, 2 outlet and 3 drain. SS items are
             ' shell side and TS items tube side.
-            ObjApp.Arrays.Item(aspenId).ValuesPureSI(1) = shellInletNozzleInDia
+            ObjApp.Arrays.Item(aspenId).ValuesPureSI(1) = ToSI(shellInletNozzleInDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Arrays.Item(aspenId).Source(1) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If shellOutletNozzleInDia <> 0 Then
             aspenId = "NozActualIDSS"
-            ObjApp.Arrays.Item(aspenId).ValuesPureSI(2) = shellOutletNozzleInDia
+            ObjApp.Arrays.Item(aspenId).ValuesPureSI(2) = ToSI(shellOutletNozzleInDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Arrays.Item(aspenId).Source(2) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If shellDrainNozzleInDia <> 0 Then
             aspenId = "NozActualIDSS"
-            ObjApp.Arrays.Item(aspenId).ValuesPureSI(3) = shellDrainNozzleInDia
+            ObjApp.Arrays.Item(aspenId).ValuesPureSI(3) = ToSI(shellDrainNozzleInDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Arrays.Item(aspenId).Source(3) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If tubeInletNozzleInDia <> 0 Then
             aspenId = "NozActualIDTS"
-            ObjApp.Arrays.Item(aspenId).ValuesPureSI(1) = tubeInletNozzleInDia
+            ObjApp.Arrays.Item(aspenId).ValuesPureSI(1) = ToSI(tubeInletNozzleInDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Arrays.Item(aspenId).Source(1) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If tubeOutletNozzleInDia <> 0 Then
             aspenId = "NozActualIDTS"
-            ObjApp.Arrays.Item(aspenId).ValuesPureSI(2) = tubeOutletNozzleInDia
+            ObjApp.Arrays.Item(aspenId).ValuesPureSI(2) = ToSI(tubeOutletNozzleInDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Arrays.Item(aspenId).Source(2) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If tubeDrainNozzleInDia <> 0 Then
             aspenId = "NozActualIDTS"
-            ObjApp.Arrays.Item(aspenId).ValuesPureSI(3) = tubeDrainNozzleInDia
+            ObjApp.Arrays.Item(aspenId).ValuesPureSI(3) = ToSI(tubeDrainNozzleInDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
             ObjApp.Arrays.Item(aspenId).Source(3) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
         End If
         If shellInletNozzleNumber <> 0 Then
@@ -1915,12 +1968,12 @@ Public Class CHtriFileConvertor
             End If
             If impingementProtectionOutDia(i) <> 0 Then
                 aspenId = "ImpPltDiam"
-                ObjApp.Scalars.Item(aspenId).ValuePureSI = impingementProtectionOutDia(i)
+                ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(impingementProtectionOutDia(i), ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
                 ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
             End If
             If impingementProtectionThickness(i) <> 0 Then
                 aspenId = "ImpPltThk"
-                ObjApp.Scalars.Item(aspenId).Value("") = impingementProtectionThickness(i)
+                ObjApp.Scalars.Item(aspenId).Value("") = ToSI(impingementProtectionThickness(i), ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
                 ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
             End If
         Next
@@ -1964,7 +2017,7 @@ Public Class CHtriFileConvertor
             ' Each curve gets one reference pressure, taken from its first row only.
             If Pressure(i - 1, 0, strm_index) <> 0 Then
                 prop_ID = "PresRef" & strmSuffix
-                ObjApp.Arrays.Item(prop_ID).ValuesPureSI(i) = Pressure(i - 1, 0, strm_index)
+                ObjApp.Arrays.Item(prop_ID).ValuesPureSI(i) = ToSI(Pressure(i - 1, 0, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
                 ObjApp.Arrays.Item(prop_ID).Source(i) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
             End If
         Next
@@ -1981,7 +2034,7 @@ Public Class CHtriFileConvertor
                     ' = 120. Changing 24 in any of these loops means changing NumPtsOnCrv to
                     ' match.
                     Dim index As Short = CShort((((i - 1) * 24) + j))
-                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = Temperature(i - 1, j - 1, strm_index)
+                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(Temperature(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K)
                     ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
                 End If
             Next
@@ -1993,7 +2046,7 @@ Public Class CHtriFileConvertor
                 If LiquidDensityAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "DensLiq" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
-                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = LiquidDensityAtPT(i - 1, j - 1, strm_index)
+                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(LiquidDensityAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_ft3_2_kg_m3)
                     ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
                 End If
             Next
@@ -2005,7 +2058,7 @@ Public Class CHtriFileConvertor
                 If LiquidCpAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "SpHtLiq" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
-                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = LiquidCpAtPT(i - 1, j - 1, strm_index)
+                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(LiquidCpAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_lbF_2_J_kgK)
                     ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
                 End If
             Next
@@ -2017,7 +2070,7 @@ Public Class CHtriFileConvertor
                 If LiquidViscosityAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "ViscLiq" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
-                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = LiquidViscosityAtPT(i - 1, j - 1, strm_index)
+                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(LiquidViscosityAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)
                     ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
                 End If
             Next
@@ -2029,7 +2082,7 @@ Public Class CHtriFileConvertor
                 If LiquidThermalConductivityAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "ThCoLiq" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
-                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = LiquidThermalConductivityAtPT(i - 1, j - 1, strm_index)
+                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(LiquidThermalConductivityAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrftF_2_W_mK)
                     ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
                 End If
             Next
@@ -2054,7 +2107,7 @@ Public Class CHtriFileConvertor
                 If EnthalpyAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "HtLdEnth" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
-                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = EnthalpyAtPT(i - 1, j - 1, strm_index)
+                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(EnthalpyAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_lb_2_J_kg)
                     ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
                 End If
             Next
@@ -2078,7 +2131,7 @@ Public Class CHtriFileConvertor
                 If VaporDensityAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "DensVap" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
-                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = VaporDensityAtPT(i - 1, j - 1, strm_index)
+                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(VaporDensityAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_ft3_2_kg_m3)
                     ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
                 End If
             Next
@@ -2090,7 +2143,7 @@ Public Class CHtriFileConvertor
                 If VaporCpAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "SpHtVap" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
-                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = VaporCpAtPT(i - 1, j - 1, strm_index)
+                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(VaporCpAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_lbF_2_J_kgK)
                     ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
                 End If
             Next
@@ -2102,7 +2155,7 @@ Public Class CHtriFileConvertor
                 If VaporViscosityAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "ViscVap" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
-                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = VaporViscosityAtPT(i - 1, j - 1, strm_index)
+                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(VaporViscosityAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)
                     ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
                 End If
             Next
@@ -2114,7 +2167,7 @@ Public Class CHtriFileConvertor
                 If VaporThermalConductivityAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "ThCoVap" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
-                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = VaporThermalConductivityAtPT(i - 1, j - 1, strm_index)
+                    ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(VaporThermalConductivityAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrftF_2_W_mK)
                     ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
                 End If
             Next
