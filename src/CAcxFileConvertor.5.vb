@@ -60,10 +60,8 @@ Partial Public Class CAcxFileConvertor
                 If i_pt = 0 Then Call .AppendNewLine("[ AirSide ] --> Tube pitch")
                 If i_fh = 0 Then Call .AppendNewLine("[ AirSide ] --> Fin height")
                 If i_ft = 0 Then Call .AppendNewLine("[ AirSide ] --> Fin thickness")
-                ' i_fintyp is a String compared with a number, so it is converted to a number
-                ' first. Text that cannot be read as a number throws here. That skips every
-                ' remaining check and makes the function return False.
-                If i_fintyp = 0 Then Call .AppendNewLine("[ AirSide ] --> Fin type")
+                ' i_fintyp is a String, so it is compared with the text "0".
+                If i_fintyp = "0" Then Call .AppendNewLine("[ AirSide ] --> Fin type")
                 If i_nf = 0 Then Call .AppendNewLine("[ AirSide ] --> Fin density")
                 If i_finsrf = 0 Then Call .AppendNewLine("[ AirSide ] --> Fin surface")
 
@@ -84,9 +82,8 @@ Partial Public Class CAcxFileConvertor
                 If i_bunmx = 0 Then Call .AppendNewLine("[ Exchanger ] --> Max bundle width")
                 If i_baymx = 0 Then Call .AppendNewLine("[ Exchanger ] --> Max bay width")
                 If i_nr = 0 Then Call .AppendNewLine("[ Exchanger ] --> No. tube rows")
-                ' i_zpass is a String, so the same numeric conversion and failure as the fin type
-                ' check applies.
-                If i_zpass = 0 Then Call .AppendNewLine("[ Exchanger ] --> Pass arrangement")
+                ' i_zpass is a String, so it is compared with the text "0" like the fin type.
+                If i_zpass = "0" Then Call .AppendNewLine("[ Exchanger ] --> Pass arrangement")
                 ' i_nin and i_non are Short, so the comparison with 0 is an integer test.
                 If i_nin = 0 Then Call .AppendNewLine("[ Exchanger ] --> Inlet noz/header")
                 If i_non = 0 Then Call .AppendNewLine("[ Exchanger ] --> Outlet noz/header")

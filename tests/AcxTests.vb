@@ -19,6 +19,9 @@ Public Class AcxTests
         Assert.Equal(433, c.Number("FinFrequency"), Precision)
         Assert.Contains("From : " & c.Input("acx_si.aci"), c.Log)
         Assert.DoesNotContain("Error:", c.Log)
+        ' The zero-value list reaches OTHER DATA past the text fin type and pass arrangement.
+        Assert.Contains("[ Options ] --> Twist ratio", c.Log)
+        Assert.DoesNotContain("[ AirSide ] --> Fin type", c.Log)
     End Sub
 
     <Fact>
