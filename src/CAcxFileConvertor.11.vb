@@ -25,13 +25,12 @@ Partial Public Class CAcxFileConvertor
                 ObjApp.Scalars(strHtfsVariableName).Value = 4
             ElseIf des = "N" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 4
-                ' From here on, the name refers to SimOption, so the shared Source assignment
-                ' after the If block marks SimOption rather than AcolProgMode when des is "N".
                 strHtfsVariableName = "SimOption"
                 ObjApp.Scalars(strHtfsVariableName).Value = 4
                 ObjApp.Scalars(strHtfsVariableName).Source = 1
             End If
             ''************ACOL1**********
+            strHtfsVariableName = "AcolProgMode"
             ObjApp.Scalars(strHtfsVariableName).Source = 1
 
             'line-1

@@ -390,7 +390,7 @@ Partial Public Class CAcxFileConvertor
             dTubePitRD = Val(strArr(74))
             dFlRaAirSide = Val(strArr(78))
             dRatioHumidity = Val(strArr(80))
-            sFluidNameOT = CStr(Val(strArr(81)))
+            sFluidNameOT = strArr(81)
             dTempOT_1 = Val(strArr(82))
             dTempOT_2 = Val(strArr(87))
             dSpHtVapOT_1 = Val(strArr(83))

@@ -206,6 +206,7 @@ Partial Public Class CAcxFileConvertor
 
         Catch ex As Exception
             Status = -1
+            errorMsg = ex.Message
         Finally
             ' Finally also runs after the early Return -1 paths, so the log always gets run
             ' details or the error, and the cursor is always reset.

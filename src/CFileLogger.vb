@@ -4,7 +4,9 @@ Public Class CFileLogger
     Public Function OpenLogFile(ByRef FileName As String) As Boolean
         Dim Ret As Boolean = False
         Try
-            ' FileMode.Create empties an existing file instead of appending to it.
+            ' A log still open is closed first. FileMode.Create empties an existing file instead
+            ' of appending to it.
+            CloseLogFile()
             fs = New IO.FileStream(FileName, IO.FileMode.Create)
             sw = New IO.StreamWriter(fs)
             Ret = True

@@ -438,10 +438,11 @@ Public Class CHtriFileConvertor
                 returnValue = SaveAsEdrFile(EdrFileName, errorMsg)
             Else
                 errorMsg = "  .htri  file dose not exist  "
+                returnValue = -1
             End If
         Catch ex As Exception
-            ' errorMsg keeps whatever it held before, and the exception text is dropped.
             returnValue = -1
+            errorMsg = ex.Message
         Finally
             ' This runs on every path, including the early Return, so the log is always written
             ' and closed and the wait cursor is always cleared.

@@ -34,8 +34,7 @@ Partial Public Class CStxFileConvertor
 		fileHandle = FreeFile
 		' Use Try block to catch file not found errors
 		Try
-			' If the open fails, readFlag is still "", so the catch leaves errorMsg empty. A
-			' missing or locked file therefore returns -1 with no message.
+			' If the open fails, readFlag is still "", so the catch reports the exception's message.
 			FileOpen(fileHandle, m_filename_cld, OpenMode.Input)
 			'Opens cold side spec file as an input or read file
 
@@ -222,11 +221,13 @@ Partial Public Class CStxFileConvertor
 
 
         Catch ex As Exception
-            ' The exception itself is not kept. The caller only sees -1 and, where readFlag was
-            ' set, which value failed.
+            ' The caller sees -1 and, where readFlag was set, which value failed; an open failure
+            ' reports the exception's message.
             ErrorCheck = -1
             If (readFlag <> "") Then
                 errorMsg = "error happened when reading the data ( " & readFlag & " ) from .cld file"
+            ElseIf errorMsg = "" Then
+                errorMsg = ex.Message
             End If
         Finally
             ' The Finally block closes the handle on both the success path and the failure path.
@@ -249,8 +250,7 @@ Partial Public Class CStxFileConvertor
 
         ' Use Try block to catch file not found errors
         Try
-            ' If the open fails, readFlag is still "", so a missing or locked file returns -1 with
-            ' an empty errorMsg.
+            ' If the open fails, readFlag is still "", so the catch reports the exception's message.
             FileOpen(fileHandle, m_filename_hot, OpenMode.Input)
             'Opens hotspec file as an input or read file
 
@@ -438,11 +438,13 @@ Partial Public Class CStxFileConvertor
             errorMsg = ""
 
         Catch ex As Exception
-            ' Any failure after the open, including the unit check, ends up here. errorMsg keeps
-            ' whatever was set before the throw when readFlag is empty.
+            ' Any failure, including the unit check, ends up here. When readFlag is empty, errorMsg
+            ' keeps the unit message, or takes the exception's message after a failed open.
             ErrorCheck = -1
             If (readFlag <> "") Then
                 errorMsg = "error happened when reading the data ( " & readFlag & " ) from .hot file"
+            ElseIf errorMsg = "" Then
+                errorMsg = ex.Message
             End If
         Finally
             ' The handle is closed only here. Unlike ReadCldFile, this method has no close inside

@@ -381,13 +381,12 @@ Partial Public Class CStxFileConvertor
 
             End If
 
-            ' This unguarded write comes after the guarded TubeOD write above, so it decides the
-            ' stored value. When tod is zero, TubeOD is written as zero and still marked as
-            ' user-supplied.
-            FunName = "TubeOD"
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
-                                   tod, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            If tod <> 0.0 Then
+                FunName = "TubeOD"
+                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                                       tod, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
+                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            End If
 
             If finthk <> 0.0 Then
                 FunName = "TubeFinThk"

@@ -54,6 +54,7 @@ Partial Public Class CStxFileConvertor
                 ObjApp.Scalars(strHtfsVariableName).Value("#/in") = 30
                 ObjApp.Scalars(strHtfsVariableName).Source = 1
             End If
+            strHtfsVariableName = "TubeType"
             ObjApp.Scalars(strHtfsVariableName).Source = 1
             strHtfsVariableName = "BafType"
 
@@ -71,6 +72,7 @@ Partial Public Class CStxFileConvertor
             ElseIf baftyp = "G" Then
             ElseIf baftyp = "T" Then
             End If
+            strHtfsVariableName = "BafType"
             ObjApp.Scalars(strHtfsVariableName).Source = 1
             strHtfsVariableName = "CleanLaneAlignment"
 

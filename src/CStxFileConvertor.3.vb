@@ -37,11 +37,10 @@ Partial Public Class CStxFileConvertor
 
             End If
         Next nIndex
+        nMark = -1
 
 TryExit:
-        nMark = -1
-        ' Always True, even when an error jumps here; nTotalLeft then counts only removals made so
-        ' far.
+        ' False when an error jumps here; nTotalLeft then counts only removals made so far.
         Delete_Repeated_Data_ColdSide = (nMark <> 0)
         nTotalLeft = nTempIndexSave
         Exit Function

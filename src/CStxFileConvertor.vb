@@ -337,8 +337,7 @@ Partial Public Class CStxFileConvertor
             ' checked at run time.
             m_objLogger.OpenLogFile(m_filename_log)
 
-            ' When a file is missing, the return value stays 0 and only errorMsg reports the
-            ' problem.
+            ' When a file is missing, -1 is returned and errorMsg names the file.
             If AllFilesExist(StiFileName, errorMsg) Then
                 Cursor.Current = Cursors.WaitCursor
 
@@ -359,9 +358,12 @@ Partial Public Class CStxFileConvertor
 
                 GenerateEdrFile = SaveAsEdrFile(EdrFileName, errorMsg)
 
+            Else
+                GenerateEdrFile = -1
             End If
         Catch ex As Exception
             GenerateEdrFile = -1
+            errorMsg = ex.Message
         Finally
             ' An empty errorMsg is taken to mean success, and the run summary is logged.
             If errorMsg = "" Then
@@ -530,7 +532,7 @@ Partial Public Class CStxFileConvertor
         Dim nCount As Short = nTempIndex
 
         Delete_Repeated_Data_HotSide = False
-        ' Any runtime error jumps to L0, so the function still returns True and nTotalLeft gets
+        ' Any runtime error jumps to L0, so the function returns False and nTotalLeft gets
         ' whatever count was reached.
         On Error GoTo L0
         For nIndex = 2 To nCount
@@ -555,9 +557,9 @@ Partial Public Class CStxFileConvertor
                 End If
             End If
         Next nIndex
+        Delete_Repeated_Data_HotSide = True
 
 L0:
-        Delete_Repeated_Data_HotSide = True
         ' nCount is a local copy, so the caller's count still marks the old end for
         ' ClearRedundantData_HotSide.
         nTotalLeft = nCount

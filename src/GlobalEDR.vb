@@ -120,7 +120,7 @@ Public Class GlobalEDR
     Public Const g_Unit_in_2_m_Add As Double = 0
     Public Const g_Unit_ft_2_m_Coef As Double = 0.3048
     Public Const g_Unit_ft_2_m_Add As Double = 0
-    Public Const g_Unit_fins_in_2_fins_m_Coef As Double = 1
+    Public Const g_Unit_fins_in_2_fins_m_Coef As Double = 39.3700787401575
     Public Const g_Unit_fins_in_2_fins_m_Add As Double = 0
     Public Const g_Unit_ft_s_2_m_s_Coef As Double = 0.3048
     Public Const g_Unit_ft_s_2_m_s_Add As Double = 0

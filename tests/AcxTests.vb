@@ -25,6 +25,22 @@ Public Class AcxTests
     End Sub
 
     <Fact>
+    Public Sub NaturalDraftRatingMarksProgramModeAndKeepsAirFluidName()
+        Dim c As New CaseFiles("acx_si")
+        ' Mode N reads the rating layout: 39 fields in place of the design layout's 40.
+        c.SetLine("acx_si.aci", 7, "N")
+        c.SetLine("acx_si.aci", 10, "120,4,2,""Counter"",1")
+        c.SetLine("acx_si.aci", 11, "1,""CS"",1,0.15,1,0.15")
+        c.SetLine("acx_si.aci", 101, "Air")
+        c.Run("acx_si.aci")
+        Assert.Equal(0, c.Status)
+        Assert.Equal("4", c.Values("AcolProgMode"))
+        Assert.Equal("1", c.Sources("AcolProgMode"))
+        Assert.Equal("1", c.Sources("SimOption"))
+        Assert.Equal("Air", c.Values("FluidNameOT"))
+    End Sub
+
+    <Fact>
     Public Sub EnglishLiquidHeatedUpGetsNegativeInletLoad()
         Dim c As New CaseFiles("acx_english")
         c.Run("acx_english.aci")
@@ -90,6 +106,7 @@ Public Class AcxTests
         Assert.Equal(373.15, u.UnitConvert(212, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K), 4)
         Assert.Equal(298.15, u.UnitConvert(25, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K), Precision)
         Assert.Equal(433, u.UnitConvert(0.433, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_fins_mm_2_fins_m), Precision)
+        Assert.Equal(11 / 0.0254, u.UnitConvert(11, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_fins_in_2_fins_m), Precision)
         Assert.Equal(0, u.UnitConvert(5, CType(0, GlobalEDR.ENUM_UNIT_CONVERT_TYPE)), Precision)
     End Sub
 End Class

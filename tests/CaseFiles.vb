@@ -11,6 +11,7 @@ Public Class CaseFiles
     Public Status As Integer
     Public ErrorMsg As String = ""
     Public Values As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+    Public Sources As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     Public Log As String = ""
 
     Public Sub New(ParamArray samples As String())
@@ -46,6 +47,7 @@ Public Class CaseFiles
             For Each line As String In File.ReadAllLines(edr).Skip(1)
                 Dim eq As Integer = line.IndexOf(" = ")
                 Values(line.Substring(0, eq)) = line.Substring(eq + 3, line.LastIndexOf(" source ") - eq - 3)
+                Sources(line.Substring(0, eq)) = line.Substring(line.LastIndexOf(" source ") + 8)
             Next
         End If
         Log = File.ReadAllText(Path.ChangeExtension(inputFile, "log"))

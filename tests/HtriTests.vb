@@ -54,7 +54,7 @@ Public Class HtriTests
     End Sub
 
     <Fact>
-    Public Sub MalformedSheetFailsWithAnErrorLog()
+    Public Sub MalformedOrMissingSheetFailsWithAnErrorLog()
         Dim c As New CaseFiles()
         IO.File.WriteAllText(c.Input("broken.xml"), "<shellTubeExchangerDataSheet unitSet=""SI"">")
         c.Run("broken.xml")
@@ -62,5 +62,10 @@ Public Class HtriTests
         Assert.StartsWith("error happened when reading the data ( xml document ) from " & c.Input("broken.xml"), c.ErrorMsg)
         Assert.StartsWith("Error:", c.Log)
         Assert.False(IO.File.Exists(c.Input("broken.edr")))
+
+        IO.File.Delete(c.Input("broken.xml"))
+        c.Run("broken.xml")
+        Assert.Equal(-1, c.Status)
+        Assert.Equal("  .htri  file dose not exist  ", c.ErrorMsg)
     End Sub
 End Class

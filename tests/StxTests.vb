@@ -64,6 +64,21 @@ Public Class StxTests
     End Sub
 
     <Fact>
+    Public Sub FinnedTubeAndNoTubesInWindowMarkTheirOwnCodes()
+        Dim c As New CaseFiles("stx_si")
+        c.SetLine("stx_si.sti", 12, "30,""W"",500,50,70,3.2,""T"",""H""")
+        c.SetLine("stx_si.sti", 13, """N"",""N"",""H"",25,400,154,154,202")
+        c.Run("stx_si.sti")
+        Assert.Equal(0, c.Status)
+        Assert.Equal("2", c.Values("TubeType"))
+        Assert.Equal("1", c.Sources("TubeType"))
+        Assert.Equal("19 #/in", c.Values("TubeFinDen"))
+        Assert.Equal("1", c.Values("BafType"))
+        Assert.Equal("1", c.Sources("BafType"))
+        Assert.Equal("2", c.Values("TubesInBafWindow"))
+    End Sub
+
+    <Fact>
     Public Sub RepeatedPointsAreRemovedOnBothSides()
         Dim hot As New CaseFiles("stx_english")
         hot.SetLine("stx_english.hot", 3, "3000000.0,240.0,0.6,3000000.0,240.0,0.6")
@@ -97,7 +112,7 @@ Public Class StxTests
     End Sub
 
     <Fact>
-    Public Sub MetricHotFileIsRefused()
+    Public Sub MetricHotFileOrMissingColdFileFails()
         Dim c As New CaseFiles("stx_si")
         c.SetLine("stx_si.hot", 1, "3,72000.0,200.0,120.0,0.0,0.0")
         c.Run("stx_si.sti")
@@ -105,5 +120,10 @@ Public Class StxTests
         Assert.Equal("the unit of the data in .hot file is invalid,it should be 1 or 2", c.ErrorMsg)
         Assert.StartsWith("Error:", c.Log)
         Assert.Empty(c.Values)
+
+        IO.File.Delete(c.Input("stx_si.cld"))
+        c.Run("stx_si.sti")
+        Assert.Equal(-1, c.Status)
+        Assert.Equal("  .cld  file dose not exist  ", c.ErrorMsg)
     End Sub
 End Class
