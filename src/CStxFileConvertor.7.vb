@@ -28,53 +28,53 @@ Partial Public Class CStxFileConvertor
 		On Error GoTo ErrorHandler
 		For nIndex = nStartIndex To nEnd
 			sArrayName = "TempCS"
-			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex, 1) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
+			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
 			' Source 1 marks the entry as user-supplied.
-			ObjApp.Arrays(sArrayName).Source(nIndex, 1) = 1
+			ObjApp.Arrays(sArrayName).Source(nIndex) = 1
 
 			sArrayName = "VapFrcCS"
-			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex, 1) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
-			ObjApp.Arrays(sArrayName).Source(nIndex, 1) = 1
+			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
+			ObjApp.Arrays(sArrayName).Source(nIndex) = 1
 
 			sArrayName = "HtLdEnthCS"
-			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex, 1) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
-			ObjApp.Arrays(sArrayName).Source(nIndex, 1) = 1
+			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
+			ObjApp.Arrays(sArrayName).Source(nIndex) = 1
 
 			sArrayName = "SpHtLiqCS"
-			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex, 1) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
-			ObjApp.Arrays(sArrayName).Source(nIndex, 1) = 1
+			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
+			ObjApp.Arrays(sArrayName).Source(nIndex) = 1
 
 			sArrayName = "ViscLiqCS"
-			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex, 1) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
-			ObjApp.Arrays(sArrayName).Source(nIndex, 1) = 1
+			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
+			ObjApp.Arrays(sArrayName).Source(nIndex) = 1
 
 			sArrayName = "ThCoLiqCS"
-			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex, 1) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
-			ObjApp.Arrays(sArrayName).Source(nIndex, 1) = 1
+			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
+			ObjApp.Arrays(sArrayName).Source(nIndex) = 1
 
 			sArrayName = "DensLiqCS"
-			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex, 1) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
-			ObjApp.Arrays(sArrayName).Source(nIndex, 1) = 1
+			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
+			ObjApp.Arrays(sArrayName).Source(nIndex) = 1
 
 			sArrayName = "SpHtVapCS"
-			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex, 1) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
-			ObjApp.Arrays(sArrayName).Source(nIndex, 1) = 1
+			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
+			ObjApp.Arrays(sArrayName).Source(nIndex) = 1
 
 			sArrayName = "ViscVapCS"
-			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex, 1) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
-			ObjApp.Arrays(sArrayName).Source(nIndex, 1) = 1
+			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
+			ObjApp.Arrays(sArrayName).Source(nIndex) = 1
 
 			sArrayName = "ThCoVapCS"
-			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex, 1) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
-			ObjApp.Arrays(sArrayName).Source(nIndex, 1) = 1
+			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
+			ObjApp.Arrays(sArrayName).Source(nIndex) = 1
 
 			sArrayName = "DensVapCS"
-			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex, 1) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
-			ObjApp.Arrays(sArrayName).Source(nIndex, 1) = 1
+			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
+			ObjApp.Arrays(sArrayName).Source(nIndex) = 1
 
 			sArrayName = "MolWtVapCS"
-			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex, 1) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
-			ObjApp.Arrays(sArrayName).Source(nIndex, 1) = 1
+			ObjApp.Arrays(sArrayName).szValuesPureSI(nIndex) = ObjApp.Arrays(sArrayName).szValuesPureSI(nLastIndex)
+			ObjApp.Arrays(sArrayName).Source(nIndex) = 1
 		Next
 		GoTo NormalExit
 ErrorHandler:

@@ -130,22 +130,13 @@ Namespace ATVDataServer
     End Class
 
     ''' <summary>
-    ''' The (index, curve) forms address the same cell as (index); they are overloads, not an
-    ''' Optional parameter, so that late-bound set_szValuesPureSI(i, v) and set_Source(i, v) bind.
+    ''' Source(index, curve) addresses the same cell as Source(index); it is an overload, not an
+    ''' Optional parameter, so that late-bound set_Source(i, v) binds.
     ''' </summary>
     Public Class ATVArray
         Inherits ATVCells
 
         Public Property szValuesPureSI(index As Integer) As String
-            Get
-                Return GetCell(index)
-            End Get
-            Set(value As String)
-                SetCell(index, value)
-            End Set
-        End Property
-
-        Public Property szValuesPureSI(index As Integer, curve As Integer) As String
             Get
                 Return GetCell(index)
             End Get
