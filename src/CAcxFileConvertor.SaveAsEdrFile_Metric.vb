@@ -48,7 +48,7 @@ Partial Public Class CAcxFileConvertor
 
             strTemp = "NumCurvTS"
             ATVApp.Scalars(strTemp).ValuePureSI = "1"
-            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
             ' Choice of case: with no vapour and no two-phase load the stream is liquid only, and
@@ -61,7 +61,7 @@ Partial Public Class CAcxFileConvertor
                 strTemp = "TempTS"
                 ' TempTS takes kelvin, so 25 °C is written as 298.15 K.
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(TIN, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)))
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                 strTemp = "HtLdEnthTS"
                 ' The inlet point carries the full heat load and the outlet point carries 0, so
@@ -74,7 +74,7 @@ Partial Public Class CAcxFileConvertor
                 If TIN < TOUT Then          'Inlet = water
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, "-" & ATVApp.Arrays(strTemp).get_szValuesPureSI(vCount))
                 End If
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                 ' Liquid properties are written only when the two liquid reference temperatures
                 ' TT1 and TT2 differ; when they are equal, the points carry no liquid properties.
@@ -85,7 +85,7 @@ Partial Public Class CAcxFileConvertor
                         ' The point temperature goes to Formula_Liquid unconverted, in the units
                         ' of the input fields; only the result goes through UnitConvert.
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TIN, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
 
                     If UU1 <> 0# And UU2 <> 0# Then
@@ -95,13 +95,13 @@ Partial Public Class CAcxFileConvertor
                         ' 2.5. The nonzero check keeps Math.Log away from 0, where it returns
                         ' negative infinity.
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Liquid(TIN, Math.Log(UU1), Math.Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
 
                     If KK1 <> 0# And KK2 <> 0# Then
                         strTemp = "ThCoLiqTS"
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TIN, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
 
                     If RR1 <> 0# And RR2 <> 0# Then
@@ -110,7 +110,7 @@ Partial Public Class CAcxFileConvertor
                         ' equally, 800 and 1000 kg/m3 give 1/((1/800 + 1/1000)/2) ≈ 888.9 kg/m3,
                         ' not 900. The nonzero check keeps 1/RR finite.
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(1 / Formula_Liquid(TIN, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)))
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
                 End If
 
@@ -118,38 +118,38 @@ Partial Public Class CAcxFileConvertor
                 vCount = vCount + 1
                 strTemp = "TempTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(TOUT, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)))
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                 strTemp = "HtLdEnthTS"
                 ' The outlet load is the zero reference for all other points.
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, 0)
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
 
                 If TT1 <> TT2 Then
                     If CC1 <> 0# And CC2 <> 0# Then
                         strTemp = "SpHtLiqTS"
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TOUT, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
 
                     If UU1 <> 0# And UU2 <> 0# Then
                         strTemp = "ViscLiqTS"
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Liquid(TOUT, Math.Log(UU1), Math.Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     End If
 
                     If KK1 <> 0# And KK2 <> 0# Then
                         strTemp = "ThCoLiqTS"
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TOUT, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
 
                     If RR1 <> 0# And RR2 <> 0# Then
                         strTemp = "DensLiqTS"
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(1 / Formula_Liquid(TOUT, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)))
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
                 End If
 
@@ -158,12 +158,12 @@ Partial Public Class CAcxFileConvertor
                 vCount = vCount + 1
                 strTemp = "TempTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(TIN, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)))
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                 strTemp = "VapFrcTS"
                 ' Both points of the vapour-only case are marked fully vapour.
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, 1)
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                 strTemp = "HtLdEnthTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Enthalpy(QV), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kg_2_J_kg)))
@@ -171,7 +171,7 @@ Partial Public Class CAcxFileConvertor
                 If TIN < TOUT Then 'Vapor
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, "-" & ATVApp.Arrays(strTemp).get_szValuesPureSI(vCount))
                 End If
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
 
                 ' Vapour properties are written only when the two vapour reference temperatures
@@ -180,19 +180,19 @@ Partial Public Class CAcxFileConvertor
                     If CC4 <> 0# And CC5 <> 0# Then
                         strTemp = "SpHtVapTS"
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TIN, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
 
                     If UU4 <> 0# And UU5 <> 0# Then
                         strTemp = "ViscVapTS"
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Vapor(TIN, Math.Log(UU4), Math.Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
 
                     If KK4 <> 0# And KK5 <> 0# Then
                         strTemp = "ThCoVapTS"
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TIN, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
 
                     If PP1 <> 0# And TT4 <> 0# And TT5 <> 0# And MW4 <> 0# And MW5 <> 0# Then
@@ -202,7 +202,7 @@ Partial Public Class CAcxFileConvertor
                         ' without UnitConvert, so the blended value goes in exactly as
                         ' Density_Metric returns it.
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(1 / Formula_Vapor(TIN, 1 / Density_Metric(TT4, MW4, PP1), 1 / Density_Metric(TT5, MW5, PP1))))   '2015 04 16
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
 
                     strTemp = "MolWtVapTS"
@@ -215,47 +215,47 @@ Partial Public Class CAcxFileConvertor
                     Else
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(MW4))
                     End If
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                 End If
 
 
                 vCount = vCount + 1
                 strTemp = "TempTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(TOUT, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)))
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                 strTemp = "VapFrcTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, 1)
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                 strTemp = "HtLdEnthTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, 0)
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
 
                 If TT4 <> TT5 Then
                     If CC4 <> 0# And CC5 <> 0# Then
                         strTemp = "SpHtVapTS"
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TOUT, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
 
                     If UU4 <> 0# And UU5 <> 0# Then
                         strTemp = "ViscVapTS"
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Vapor(TOUT, Math.Log(UU4), Math.Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
 
                     If KK4 <> 0# And KK5 <> 0# Then
                         strTemp = "ThCoVapTS"
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TOUT, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
 
                     If MW4 <> 0# And MW5 <> 0# Then
                         strTemp = "DensVapTS"
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(1 / Formula_Vapor(TOUT, 1 / Density_Metric(TT4, MW4, PP1), 1 / Density_Metric(TT5, MW5, PP1))))  '2015 04 16
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
 
                     strTemp = "MolWtVapTS"
@@ -266,7 +266,7 @@ Partial Public Class CAcxFileConvertor
                     Else
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(MW4))
                     End If
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                 End If
 
             ElseIf QTP <> 0# Then        '(3)PURCHASE SUB
@@ -274,21 +274,21 @@ Partial Public Class CAcxFileConvertor
                 vCount = vCount + 1
                 strTemp = "TempTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(TIN, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)))
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                 strTemp = "VapFrcTS"
                 ' In the two-phase case, each point takes its vapour fraction from the design
                 ' data: YC1 at the inlet, YC5 at the outlet, and YC2 to YC4 at the intermediate
                 ' points.
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(YC1))
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                 strTemp = "HtLdEnthTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Enthalpy(QT), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kg_2_J_kg)))
                 If TIN < TOUT Then          'Inlet = water
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, "-" & ATVApp.Arrays(strTemp).get_szValuesPureSI(vCount))
                 End If
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
 
                 ' Liquid properties are written only while some liquid is present (vapour fraction
@@ -299,25 +299,25 @@ Partial Public Class CAcxFileConvertor
                         If CC1 <> 0# And CC2 <> 0# Then
                             strTemp = "SpHtLiqTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TIN, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If UU1 <> 0# And UU2 <> 0# Then
                             strTemp = "ViscLiqTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Liquid(TIN, Math.Log(UU1), Math.Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If KK1 <> 0# And KK2 <> 0# Then
                             strTemp = "ThCoLiqTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TIN, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If RR1 <> 0# And RR2 <> 0# Then
                             strTemp = "DensLiqTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(1 / Formula_Liquid(TIN, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
                     End If
                 End If
@@ -328,25 +328,25 @@ Partial Public Class CAcxFileConvertor
                         If CC4 <> 0# And CC5 <> 0# Then
                             strTemp = "SpHtVapTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TIN, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If UU4 <> 0# And UU5 <> 0# Then
                             strTemp = "ViscVapTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Vapor(TIN, Math.Log(UU4), Math.Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If KK4 <> 0# And KK5 <> 0# Then
                             strTemp = "ThCoVapTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TIN, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If PP1 <> 0# And TT4 <> 0# And TT5 <> 0# And MW4 <> 0# And MW5 <> 0# Then
                             strTemp = "DensVapTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(1 / Formula_Vapor(TIN, 1 / Density_Metric(TT4, MW4, PP1), 1 / Density_Metric(TT5, MW5, PP1))))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         strTemp = "MolWtVapTS"
@@ -365,7 +365,7 @@ Partial Public Class CAcxFileConvertor
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(Formula_Vapor(TIN, MW4, MW5)))
                             End If
                         End If
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
                 End If
 
@@ -373,40 +373,40 @@ Partial Public Class CAcxFileConvertor
                 vCount = vCount + 1
                 strTemp = "TempTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(TOUT, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)))
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                 strTemp = "VapFrcTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(YC5))
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                 strTemp = "HtLdEnthTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, 0)
-                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                 If YC5 < 1# Then
                     If TT1 <> TT2 Then
                         If CC1 <> 0# And CC2 <> 0# Then
                             strTemp = "SpHtLiqTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TOUT, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If UU1 <> 0# And UU2 <> 0# Then
                             strTemp = "ViscLiqTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Liquid(TOUT, Math.Log(UU1), Math.Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If KK1 <> 0# And KK2 <> 0# Then
                             strTemp = "ThCoLiqTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TOUT, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If RR1 <> 0# And RR2 <> 0# Then
                             strTemp = "DensLiqTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(1 / Formula_Liquid(TOUT, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
                     End If
                 End If
@@ -416,25 +416,25 @@ Partial Public Class CAcxFileConvertor
                         If CC4 <> 0# And CC5 <> 0# Then
                             strTemp = "SpHtVapTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TOUT, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If UU4 <> 0# And UU5 <> 0# Then
                             strTemp = "ViscVapTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Vapor(TOUT, Math.Log(UU4), Math.Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If KK4 <> 0# And KK5 <> 0# Then
                             strTemp = "ThCoVapTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TOUT, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If PP1 <> 0# And TT4 <> 0# And TT5 <> 0# And MW4 <> 0# And MW5 <> 0# Then
                             strTemp = "DensVapTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(1 / Formula_Vapor(TOUT, 1 / Density_Metric(TT4, MW4, PP1), 1 / Density_Metric(TT5, MW5, PP1))))  '2015 04 16
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         strTemp = "MolWtVapTS"
@@ -449,7 +449,7 @@ Partial Public Class CAcxFileConvertor
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(Formula_Vapor(TOUT, MW4, MW5)))
                             End If
                         End If
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
                 End If
 
@@ -461,42 +461,42 @@ Partial Public Class CAcxFileConvertor
                     vCount = vCount + 1
                     strTemp = "TempTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(TC1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)))
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     strTemp = "VapFrcTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(1))
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     strTemp = "HtLdEnthTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Enthalpy(QC1), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kg_2_J_kg)))
                     If TIN < TOUT Then          'Inlet = water
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, "-" & ATVApp.Arrays(strTemp).get_szValuesPureSI(vCount))
                     End If
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     If TT4 <> TT5 Then
                         If CC4 <> 0# And CC5 <> 0# Then
                             strTemp = "SpHtVapTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TC1, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If UU4 <> 0# And UU5 <> 0# Then
                             strTemp = "ViscVapTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Vapor(TC1, Math.Log(UU4), Math.Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If KK4 <> 0# And KK5 <> 0# Then
                             strTemp = "ThCoVapTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TC1, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If MW4 <> 0# And MW5 <> 0# Then
                             strTemp = "DensVapTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(1 / Formula_Vapor(TC1, 1 / Density_Metric(TT4, MW4, PP1), 1 / Density_Metric(TT5, MW5, PP1))))  '2015 04 16
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         strTemp = "MolWtVapTS"
@@ -509,7 +509,7 @@ Partial Public Class CAcxFileConvertor
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(Formula_Vapor(TC1, MW4, MW5)))
                             End If
                         End If
-                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                        ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                     End If
                 End If
 
@@ -520,43 +520,43 @@ Partial Public Class CAcxFileConvertor
                     vCount = vCount + 1
                     strTemp = "TempTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(TC2, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)))
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     strTemp = "VapFrcTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(YC2))
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     strTemp = "HtLdEnthTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Enthalpy(QC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kg_2_J_kg)))    '2019 04 25
                     If TIN < TOUT Then          'Inlet = water
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, "-" & ATVApp.Arrays(strTemp).get_szValuesPureSI(vCount))
                     End If
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     If YC2 < 1# Then
                         If TT1 <> TT2 Then
                             If CC1 <> 0# And CC2 <> 0# Then
                                 strTemp = "SpHtLiqTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TC2, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If UU1 <> 0# And UU2 <> 0# Then
                                 strTemp = "ViscLiqTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Liquid(TC2, Math.Log(UU1), Math.Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If KK1 <> 0# And KK2 <> 0# Then
                                 strTemp = "ThCoLiqTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TC2, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If RR1 <> 0# And RR2 <> 0# Then
                                 strTemp = "DensLiqTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(1 / Formula_Liquid(TC2, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
                         End If
                     End If
@@ -566,25 +566,25 @@ Partial Public Class CAcxFileConvertor
                             If CC4 <> 0# And CC5 <> 0# Then
                                 strTemp = "SpHtVapTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TC2, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If UU4 <> 0# And UU5 <> 0# Then
                                 strTemp = "ViscVapTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Vapor(TC2, Math.Log(UU4), Math.Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If KK4 <> 0# And KK5 <> 0# Then
                                 strTemp = "ThCoVapTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TC2, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If MW4 <> 0# And MW5 <> 0# Then
                                 strTemp = "DensVapTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(1 / Formula_Vapor(TC2, 1 / Density_Metric(TT4, MW4, PP1), 1 / Density_Metric(TT5, MW5, PP1))))  '2015 04 16
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             strTemp = "MolWtVapTS"
@@ -601,7 +601,7 @@ Partial Public Class CAcxFileConvertor
                                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(Formula_Vapor(TC2, MW4, MW5)))
                                 End If
                             End If
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
                     End If
 
@@ -611,43 +611,43 @@ Partial Public Class CAcxFileConvertor
                     vCount = vCount + 1
                     strTemp = "TempTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(TC3, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)))
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     strTemp = "VapFrcTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(YC3))
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     strTemp = "HtLdEnthTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Enthalpy(QC3), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kg_2_J_kg)))
                     If TIN < TOUT Then          'Inlet = water
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, "-" & ATVApp.Arrays(strTemp).get_szValuesPureSI(vCount))
                     End If
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     If YC3 < 1# Then
                         If TT1 <> TT2 Then
                             If CC1 <> 0# And CC2 <> 0# Then
                                 strTemp = "SpHtLiqTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TC3, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If UU1 <> 0# And UU2 <> 0# Then
                                 strTemp = "ViscLiqTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Liquid(TC3, Math.Log(UU1), Math.Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If KK1 <> 0# And KK2 <> 0# Then
                                 strTemp = "ThCoLiqTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TC3, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If RR1 <> 0# And RR2 <> 0# Then
                                 strTemp = "DensLiqTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(1 / Formula_Liquid(TC3, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
                         End If
                     End If
@@ -657,25 +657,25 @@ Partial Public Class CAcxFileConvertor
                             If CC4 <> 0# And CC5 <> 0# Then
                                 strTemp = "SpHtVapTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TC3, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If UU4 <> 0# And UU5 <> 0# Then
                                 strTemp = "ViscVapTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Vapor(TC3, Math.Log(UU4), Math.Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If KK4 <> 0# And KK5 <> 0# Then
                                 strTemp = "ThCoVapTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TC3, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If MW4 <> 0# And MW5 <> 0# Then
                                 strTemp = "DensVapTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(1 / Formula_Vapor(TC3, 1 / Density_Metric(TT4, MW4, PP1), 1 / Density_Metric(TT5, MW5, PP1))))  '2015 04 16
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             strTemp = "MolWtVapTS"
@@ -690,7 +690,7 @@ Partial Public Class CAcxFileConvertor
                                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(Formula_Vapor(TC3, MW4, MW5)))
                                 End If
                             End If
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
                     End If
 
@@ -700,43 +700,43 @@ Partial Public Class CAcxFileConvertor
                     vCount = vCount + 1
                     strTemp = "TempTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(TC4, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)))
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     strTemp = "VapFrcTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(YC4))
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     strTemp = "HtLdEnthTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Enthalpy(QC4), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kg_2_J_kg)))
                     If TIN < TOUT Then          'Inlet = water
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, "-" & ATVApp.Arrays(strTemp).get_szValuesPureSI(vCount))
                     End If
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     If YC4 < 1# Then
                         If TT1 <> TT2 Then
                             If CC1 <> 0# And CC2 <> 0# Then
                                 strTemp = "SpHtLiqTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TC4, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If UU1 <> 0# And UU2 <> 0# Then
                                 strTemp = "ViscLiqTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Liquid(TC4, Math.Log(UU1), Math.Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If KK1 <> 0# And KK2 <> 0# Then
                                 strTemp = "ThCoLiqTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TC4, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If RR1 <> 0# And RR2 <> 0# Then
                                 strTemp = "DensLiqTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(1 / Formula_Liquid(TC4, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
                         End If
                     End If
@@ -746,25 +746,25 @@ Partial Public Class CAcxFileConvertor
                             If CC4 <> 0# And CC5 <> 0# Then
                                 strTemp = "SpHtVapTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TC4, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If UU4 <> 0# And UU5 <> 0# Then
                                 strTemp = "ViscVapTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Vapor(TC4, Math.Log(UU4), Math.Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If KK4 <> 0# And KK5 <> 0# Then
                                 strTemp = "ThCoVapTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Vapor(TC4, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             If PP1 <> 0# And TT4 <> 0# And TT5 <> 0# And MW4 <> 0# And MW5 <> 0# Then
                                 strTemp = "DensVapTS"
                                 ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(1 / Formula_Vapor(TC4, 1 / Density_Metric(TT4, MW4, PP1), 1 / Density_Metric(TT5, MW5, PP1))))   '2015 04 16
-                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                                ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                             End If
 
                             strTemp = "MolWtVapTS"
@@ -779,7 +779,7 @@ Partial Public Class CAcxFileConvertor
                                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(Formula_Vapor(TC4, MW4, MW5)))
                                 End If
                             End If
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
                     End If
                 End If
@@ -791,42 +791,42 @@ Partial Public Class CAcxFileConvertor
                     vCount = vCount + 1
                     strTemp = "TempTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(TC5, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)))
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     strTemp = "VapFrcTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, 0)
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     strTemp = "HtLdEnthTS"
                     ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Enthalpy(QC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kg_2_J_kg)))
                     If TIN < TOUT Then          'Inlet = water
                         ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, "-" & ATVApp.Arrays(strTemp).get_szValuesPureSI(vCount))
                     End If
-                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                    ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                     If TT1 <> TT2 Then
                         If CC1 <> 0# And CC2 <> 0# Then
                             strTemp = "SpHtLiqTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TC5, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If UU1 <> 0# And UU2 <> 0# Then
                             strTemp = "ViscLiqTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Math.Exp(Formula_Liquid(TC5, Math.Log(UU1), Math.Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If KK1 <> 0# And KK2 <> 0# Then
                             strTemp = "ThCoLiqTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(Formula_Liquid(TC5, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
 
                         If RR1 <> 0# And RR2 <> 0# Then
                             strTemp = "DensLiqTS"
                             ATVApp.Arrays(strTemp).set_szValuesPureSI(vCount, CStr(unit_conversion.UnitConvert(1 / Formula_Liquid(TC5, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)))
-                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                            ATVApp.Arrays(strTemp).set_Source(vCount, ATVInterfacesVB.ATVDataSource.ATVUserInput)
                         End If
                     End If
                 End If
@@ -835,7 +835,7 @@ Partial Public Class CAcxFileConvertor
 
             strTemp = "PrDrAlloOT"
             ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_sp, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_bar_2_Pa)
-            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
             ' A zero in an optional design field means the value was not given. Guarded entries
@@ -843,13 +843,13 @@ Partial Public Class CAcxFileConvertor
             If i_fdiamx <> 0# Then
                 strTemp = "FanOD"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_fdiamx, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_del <> 0# Then
                 strTemp = "TwistTapeThk"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_del, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_dto <> 0# Then
@@ -857,7 +857,7 @@ Partial Public Class CAcxFileConvertor
                 ' Fin tip diameter is tube OD plus two fin heights. For example, 25.4 mm + 2 ×
                 ' 15.9 mm = 57.2 mm, written as 0.0572 m. Only entry 1 of the array is set.
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(1, CStr(unit_conversion.UnitConvert((i_dto + 2 * i_fh), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)))
-                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.ATVUserInput)
             End If
 
             If i_dto <> 0# And i_xt <> 0# Then
@@ -866,116 +866,116 @@ Partial Public Class CAcxFileConvertor
                 ' walls. For example, 5 × (25.4 − 2 × 2.1) = 5 × 21.2 = 106 mm, written as 0.106
                 ' m. Both i_dto and i_xt must be nonzero.
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_ytwist * (i_dto - 2 * i_xt), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             ' Unguarded entries such as this one are written even when the design value is 0.
             strTemp = "BundWidMax"
             ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_bunmx, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m_2_m)
-            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             '2018 03 31
             strTemp = "BayWidMax"
             ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_baymx, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m_2_m)
-            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             If i_dto <> 0# Then
                 strTemp = "TubeOD"
                 ' mm to m: 25.4 mm becomes 0.0254 m.
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_dto, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_xt <> 0# Then
                 strTemp = "TubeWallThk"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_xt, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_xt <> 0# Then           'need another unit conversion function
                 strTemp = "arTubeWallThk"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(1, unit_conversion.UnitConvert(i_xt, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
-                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.ATVUserInput)
             End If
 
             strTemp = "TubeLng"
             ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_L, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m_2_m)
-            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             If i_pt <> 0# Then
                 strTemp = "TubePitFR"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_pt, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_tubek <> 0# Then
                 strTemp = "TubeThCo"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_tubek, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_ft <> 0# Then
                 strTemp = "FinThk"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_ft, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_ft <> 0# Then
                 strTemp = "arFinThk"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(1, unit_conversion.UnitConvert(i_ft, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
-                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.ATVUserInput)
             End If
 
             If i_nf <> 0# Then
                 strTemp = "FinFrequency"
                 ' Fin density goes from per mm to per m: 0.43 fins/mm becomes 430 fins/m.
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_nf, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_fins_mm_2_fins_m)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_nf <> 0# Then
                 strTemp = "arFinFrequency"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(1, unit_conversion.UnitConvert(i_nf, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_fins_mm_2_fins_m))
-                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.ATVUserInput)
             End If
 
             If i_fink <> 0# Then
                 strTemp = "arTubeFinThCo"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(1, unit_conversion.UnitConvert(i_fink, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK))
-                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.ATVUserInput)
             End If
 
             strTemp = "TempAirInlet"
             ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_tgin, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
-            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             strTemp = "AltdAbvSea"
             ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_elev, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m_2_m)
-            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             If i_vfs <> 0# Then          '2017 08 17
                 strTemp = "VelXside"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_vfs, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m_s_2_m_s)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If dFlRaAirSide <> 0# Then
                 strTemp = "FlRaAirSide"
                 ' kg/h to kg/s: 36000 kg/h becomes 10 kg/s.
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(dFlRaAirSide, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_h_2_kg_s)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If dInletGaugePres <> 0# Then
                 strTemp = "InletGaugePres"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(dInletGaugePres, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_bar_2_Pa)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_dpwrmx <> 0# Then
                 strTemp = "FanPwMax"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_dpwrmx, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kw_2_W)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             'new VFD 2016 07 06
@@ -984,157 +984,157 @@ Partial Public Class CAcxFileConvertor
                 ' when nonzero.
                 strTemp = "NozActualODTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(1, unit_conversion.UnitConvert(i_diain, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
-                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.ATVUserInput)
             End If
 
             If i_diaout <> 0# Then
                 strTemp = "NozActualODTS"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(2, unit_conversion.UnitConvert(i_diaout, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
-                ATVApp.Arrays(strTemp).set_Source(2, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(2, ATVInterfacesVB.ATVDataSource.ATVUserInput)
             End If
             '' end of VFD 2016 07 06
 
             strTemp = "HTCSpecOT"
             ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_zhob, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_m2hC_2_W_m2K)
-            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             strTemp = "FoulResOT"
             ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_rfo, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m2hC_kcal_2_m2K_W)
-            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             If (dTubePitRD <> 0#) Then
                 strTemp = "TubePitRD"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(dTubePitRD, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             strTemp = "HTCSpecVapTS"
             ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_zhi, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_m2hC_2_W_m2K)
-            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
             strTemp = "TubesideFoulThk"
             ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_flthk, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             If (i_dto <> 0#) Then
                 strTemp = "TubeOD"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_dto, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_pt <> 0# Then
                 strTemp = "TubePitFR"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_pt, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If (i_ft <> 0#) Then
                 strTemp = "FinThk"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_ft, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
 
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If (i_nf <> 0#) Then
                 strTemp = "FinFrequency"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_nf, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_fins_mm_2_fins_m)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             ' Outlet data uses two entries: entry 1 takes dTempOT_1 and entry 2 takes dTempOT_2.
             strTemp = "TempOT"                                  'OUTLET DRAIN TEMPERATURE
             ATVApp.Arrays(strTemp).set_szValuesPureSI(1, CStr(unit_conversion.UnitConvert(dTempOT_1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)))
-            ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+            ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
             ' The outlet curve count and vapour fraction are written only when that entry's
             ' specific heat is nonzero: entry 1 from dSpHtVapOT_1, entry 2 from dSpHtVapOT_2.
             If dSpHtVapOT_1 <> 0# Then                          'OUTLET DRAIN TEMPERATURE
                 strTemp = "SpHtVapOT"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(1, CStr(unit_conversion.UnitConvert(dSpHtVapOT_1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                 strTemp = "NumCurvOT"
                 ATVApp.Scalars(strTemp).ValuePureSI = "1"
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 strTemp = "VapFrcOT"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(1, "1")
-                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.ATVUserInput)
             End If
 
             If dViscVapOT_1 <> 0# Then
                 strTemp = "ViscVapOT"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(1, CStr(unit_conversion.UnitConvert(dViscVapOT_1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.ATVUserInput)
             End If
 
             If dThCoVapOT_1 <> 0# Then
                 strTemp = "ThCoVapOT"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(1, CStr(unit_conversion.UnitConvert(dThCoVapOT_1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.ATVUserInput)
             End If
 
 
             strTemp = "TempOT"                                  'OUTLET VAPOR TEMPERATURE
             ATVApp.Arrays(strTemp).set_szValuesPureSI(2, CStr(unit_conversion.UnitConvert(dTempOT_2, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)))
-            ATVApp.Arrays(strTemp).set_Source(2, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+            ATVApp.Arrays(strTemp).set_Source(2, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
             If dSpHtVapOT_2 <> 0# Then                          'OUTLET VAPOR TEMPERATURE
                 strTemp = "SpHtVapOT"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(2, CStr(unit_conversion.UnitConvert(dSpHtVapOT_2, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kcal_kgC_2_J_kgK)))
-                ATVApp.Arrays(strTemp).set_Source(2, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(2, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
                 strTemp = "VapFrcOT"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(2, "1")
-                ATVApp.Arrays(strTemp).set_Source(2, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(2, ATVInterfacesVB.ATVDataSource.ATVUserInput)
             End If
 
             If dViscVapOT_2 <> 0# Then
                 strTemp = "ViscVapOT"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(2, CStr(unit_conversion.UnitConvert(dViscVapOT_2, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)))
-                ATVApp.Arrays(strTemp).set_Source(2, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(2, ATVInterfacesVB.ATVDataSource.ATVUserInput)
             End If
 
             If dThCoVapOT_2 <> 0# Then
                 strTemp = "ThCoVapOT"
                 ATVApp.Arrays(strTemp).set_szValuesPureSI(2, CStr(unit_conversion.UnitConvert(dThCoVapOT_2, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mK_2_W_mK)))
-                ATVApp.Arrays(strTemp).set_Source(2, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+                ATVApp.Arrays(strTemp).set_Source(2, ATVInterfacesVB.ATVDataSource.ATVUserInput)
             End If
 
 
             If WT <> 0# Then
                 strTemp = "FlRaTS"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(WT, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_h_2_kg_s)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             strTemp = "TempInTS"
             ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(TIN, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
-            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             ' Operating pressure is written only when PP1 is nonzero.
             If PP1 <> 0# Then
                 strTemp = "PresOperInTS"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(PP1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_bar_2_Pa)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
 
             strTemp = "TempOutTS"
             ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(TOUT, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
-            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
             If PD <> 0# Then
                 strTemp = "EstPrDrTS"
                 ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(PD, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_bar_2_Pa)
-                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+                ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             strTemp = "FoulResTS"
             ATVApp.Scalars(strTemp).ValuePureSI = unit_conversion.UnitConvert(i_rfi, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m2hC_kcal_2_m2K_W)
-            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.DS_UserInput
+            ATVApp.Scalars(strTemp).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             ' Curve points are appended as inlet, outlet, then TC1 to TC5, so they are not in
             ' temperature order until this runs. It must come after every point is written and
@@ -1153,7 +1153,7 @@ Partial Public Class CAcxFileConvertor
             ' The reference pressure is written without a guard, so a zero PP1 is written as 0 Pa.
             ' The vapour densities above were computed from the same PP1.
             ATVApp.Arrays(strTemp).set_szValuesPureSI(1, CStr(unit_conversion.UnitConvert(PP1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_bar_2_Pa)))
-            ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.DS_UserInput)
+            ATVApp.Arrays(strTemp).set_Source(1, ATVInterfacesVB.ATVDataSource.ATVUserInput)
 
             ' strTemp is cleared so that a failure in SaveApp is not reported against the last
             ' entry written.

@@ -52,7 +52,7 @@ Partial Public Class CAcxFileConvertor
             ' The curve count is written as text, before any point is added. It is written again
             ' after the points are sorted.
             objApp.Scalars(my_strValueName).ValuePureSI = "1"
-            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             ' ts_num is 0 here and is raised before each point, so the first point is index 1.
             ' Every entry for one point (temperature, vapour fraction, heat load, properties) must
@@ -74,7 +74,7 @@ Partial Public Class CAcxFileConvertor
                 my_strValueName = "TempTS"
                 ' Celsius to kelvin, for example 40 C becomes 313.15 K.
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(TIN, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)      'C => K TempInTS
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 my_strValueName = "HtLdEnthTS"
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Enthalpy(QL), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kg_2_J_kg)      'kJ/kg => J/kg 
@@ -84,7 +84,7 @@ Partial Public Class CAcxFileConvertor
                     ' load is made negative by putting a minus sign in front of the stored text.
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = "-" & objApp.Arrays(my_strValueName).szValuesPureSI(ts_num)
                 End If
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 'Add liquid properties in Tin TS section
 
@@ -96,7 +96,7 @@ Partial Public Class CAcxFileConvertor
                     If (CC1 <> 0) And (CC2 <> 0) Then    'The Liquid specific heat capacity
                         my_strValueName = "SpHtLiqTS"
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TIN, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK) 'kJ/kg*C =>J/(kg*K)   
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
 
                     ' Both values must be nonzero because they go through Log, and Log of 0 in
@@ -108,13 +108,13 @@ Partial Public Class CAcxFileConvertor
                         ' For example, with 1.0 and 0.25 mPa s, a midpoint in log space would give
                         ' 0.5 mPa s, not the straight average of 0.625.
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Liquid(TIN, Log(UU1), Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)  'mPas => Pas   
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
 
                     If (KK1 <> 0) And (KK2 <> 0) Then     'The Liquid Thermal conductivity
                         my_strValueName = "ThCoLiqTS"
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TIN, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)   '(W/(m*C)) => (W/(m*K))   
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
                     ' Both densities are inverted below, so the nonzero checks also keep 1/RR1 and
                     ' 1/RR2 from dividing by zero.
@@ -125,7 +125,7 @@ Partial Public Class CAcxFileConvertor
                         ' 0.001125 would store about 889 kg/m3, not 900.
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(1 / Formula_Liquid(TIN, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)
                         '(kg/m^3) => (kg/m^3)  
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
                 End If
 
@@ -133,13 +133,13 @@ Partial Public Class CAcxFileConvertor
                 ts_num = ts_num + 1
                 my_strValueName = "TempTS"
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(TOUT, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)      'C => K   TempOutTS
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 my_strValueName = "HtLdEnthTS"
                 ' The outlet is the zero reference for every HtLdEnthTS value. This holds in all
                 ' three branches.
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 0
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 'Add Liquid properties in OT TS
 
@@ -147,19 +147,19 @@ Partial Public Class CAcxFileConvertor
                     If (CC1 <> 0) And (CC2 <> 0) Then     'The Liquid specific heat capacity
                         my_strValueName = "SpHtLiqTS"
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TOUT, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK) 'kJ/kg*C => J/(kg*K)   
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
 
                     If (UU1 <> 0) And (UU2 <> 0) Then    'The Liquid dynamic viscosity
                         my_strValueName = "ViscLiqTS"
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Liquid(TOUT, Log(UU1), Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)  'mPas => Pas   
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
 
                     If (KK1 <> 0) And (KK2 <> 0) Then   'The Liquid thermal conductivity
                         my_strValueName = "ThCoLiqTS"
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TOUT, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)      '(W/(m*C)) => (W/(m*K))   
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
 
                     If (RR1 <> 0) And (RR2 <> 0) Then      'The liquid density
@@ -167,7 +167,7 @@ Partial Public Class CAcxFileConvertor
                         my_strValueName = "DensLiqTS"
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(1 / Formula_Liquid(TOUT, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)
                         '(kg/m^3) => (kg/m^3)  
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
                 End If
 
@@ -179,20 +179,20 @@ Partial Public Class CAcxFileConvertor
 
                 my_strValueName = "TempTS"
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(TIN, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)      'C => K   TempInTS
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 my_strValueName = "VapFrcTS"
                 ' Every point in the vapour-only branch is given a vapour fraction of exactly 1,
                 ' both at the inlet and at the outlet.
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 1     'Pure Vapor => 1 VapFrcTS
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 my_strValueName = "HtLdEnthTS"
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Enthalpy(QV), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kg_2_J_kg)      'kJ/kg => J/kg 
                 If TIN < TOUT Then
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = "-" & objApp.Arrays(my_strValueName).szValuesPureSI(ts_num)
                 End If
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 'Add Vapor properties in Tin TS section
 
@@ -200,19 +200,19 @@ Partial Public Class CAcxFileConvertor
                     If (CC4 <> 0) And (CC5 <> 0) Then         'The Vapor specific heat capacity
                         my_strValueName = "SpHtVapTS"
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TIN, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK) 'kJ/kg*C =>J/(kg*K)   
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
 
                     If ((UU4 <> 0) And (UU5 <> 0)) Then  'The Vapor dynamic viscosity
                         my_strValueName = "ViscVapTS"
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Vapor(TIN, Log(UU4), Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)  'mPas => Pas   
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
 
                     If (KK4 <> 0) And (KK5 <> 0) Then       'The vapor thermal conductivity
                         my_strValueName = "ThCoVapTS"
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TIN, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)   '(W/(m*C)) => (W/(m*K))   
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
 
                     'The vapor density
@@ -224,7 +224,7 @@ Partial Public Class CAcxFileConvertor
                         ' Combined on reciprocals, like the liquid density, but this value does
                         ' not pass through UnitConvert.
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 1 / Formula_Vapor(TIN, 1 / Density_SI(TT4, MW4, PP1), 1 / Density_SI(TT5, MW5, PP1))
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
                     my_strValueName = "MolWtVapTS"
                     ' If MW4 equals MW5, the value is stored directly, even when both are 0. If
@@ -238,7 +238,7 @@ Partial Public Class CAcxFileConvertor
                     End If
 
                     ' Source is set whether or not a molar weight was written just above.
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 End If
 
@@ -246,41 +246,41 @@ Partial Public Class CAcxFileConvertor
                 ts_num = ts_num + 1
                 my_strValueName = "TempTS"
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(TOUT, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)      'C => K   TempOutTS
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 my_strValueName = "VapFrcTS"
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 1
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 my_strValueName = "HtLdEnthTS"
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 0
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 'Add Vapor properties in OT TS
                 If (TT4 <> TT5) Then
                     If (CC4 <> 0) And (CC5 <> 0) Then        'The Vapor specific heat capacity
                         my_strValueName = "SpHtVapTS"
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TOUT, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK) 'kJ/kg*C => J/(kg*K)   
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
 
                     If (UU4 <> 0) And (UU5 <> 0) Then      'The Vapor dynamic viscosity
                         my_strValueName = "ViscVapTS"
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Vapor(TOUT, Log(UU4), Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)  'mPas => Pas   
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
 
                     If (KK4 <> 0) And (KK5 <> 0) Then         'The vapor thermal conductivity
                         my_strValueName = "ThCoVapTS"
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TOUT, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)  '(W/(m*C)) => (W/(m*K))   
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
 
                     'The vapor density
                     If (PP1 <> 0 And TT4 <> 0 And TT5 <> 0 And MW4 <> 0 And MW5 <> 0) Then
                         my_strValueName = "DensVapTS"
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 1 / Formula_Vapor(TOUT, 1 / Density_SI(TT4, MW4, PP1), 1 / Density_SI(TT5, MW5, PP1))
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
                     my_strValueName = "MolWtVapTS"
                     If (MW4 <> MW5) Then
@@ -291,7 +291,7 @@ Partial Public Class CAcxFileConvertor
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = MW4 'kg/kmol
                     End If
 
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                 End If
 
             ElseIf (QTP <> 0) Then
@@ -302,20 +302,20 @@ Partial Public Class CAcxFileConvertor
 
                 my_strValueName = "TempTS"
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(TIN, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)      'C => K   TempInTS
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 my_strValueName = "VapFrcTS"
                 ' YC1 is the inlet vapour fraction. It decides below whether liquid properties,
                 ' vapour properties or both are written for the inlet point.
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = YC1
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 my_strValueName = "HtLdEnthTS"
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Enthalpy(QT), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kg_2_J_kg)      'kJ/kg => J/kg 
                 If TIN < TOUT Then
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = "-" & objApp.Arrays(my_strValueName).szValuesPureSI(ts_num)
                 End If
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 'Save liquid properties input for stream 1 
 
@@ -327,26 +327,26 @@ Partial Public Class CAcxFileConvertor
                         If (CC1 <> 0) And (CC2 <> 0) Then        'The liquid specific heat capacity
                             my_strValueName = "SpHtLiqTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TIN, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK)  'kJ/kg*C =>J/(kg*K)   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
 
                         If (UU1 <> 0) And (UU2 <> 0) Then         'The liquid dynamic viscosity
                             my_strValueName = "ViscLiqTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Liquid(TIN, Log(UU1), Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)  'mPas => Pas   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
 
                         If (KK1 <> 0) And (KK2 <> 0) Then            'The liquid thermal conductivity
                             my_strValueName = "ThCoLiqTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TIN, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)    '(W/(m*C)) => (W/(m*K))   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
 
                         If (RR1 <> 0 And RR2 <> 0) Then              'The Liquid Density
                             my_strValueName = "DensLiqTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(1 / Formula_Liquid(TIN, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)
                             '(kg/m^3) => (kg/m^3)  
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
                     End If
                 End If
@@ -360,26 +360,26 @@ Partial Public Class CAcxFileConvertor
                         If (CC4 <> 0) And (CC5 <> 0) Then         'The Vapor specific heat capacity
                             my_strValueName = "SpHtVapTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TIN, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK)     'kJ/kg*C =>J/(kg*K)   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
 
                         If (UU4 <> 0) And (UU5 <> 0) Then         'The vapor dynamic viscosity
                             my_strValueName = "ViscVapTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Vapor(TIN, Log(UU4), Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)  'mPas => Pas   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
 
                         If (KK4 <> 0) And (KK5 <> 0) Then       'The vapor thermal conductivity
                             my_strValueName = "ThCoVapTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TIN, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)      '(W/(m*C)) => (W/(m*K))   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
 
                         'The vapor density
                         If (PP1 <> 0 And TT4 <> 0 And TT5 <> 0 And MW4 <> 0 And MW5 <> 0) Then
                             my_strValueName = "DensVapTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 1 / Formula_Vapor(TIN, 1 / Density_SI(TT4, MW4, PP1), 1 / Density_SI(TT5, MW5, PP1))
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
                         my_strValueName = "MolWtVapTS"
                         If (MW4 <> 0) And (MW5 <> 0) Then       'The vapor molar weight
@@ -403,7 +403,7 @@ Partial Public Class CAcxFileConvertor
                         End If
 
 
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
 
                 End If
@@ -413,19 +413,19 @@ Partial Public Class CAcxFileConvertor
                 ts_num = ts_num + 1
                 my_strValueName = "TempTS"
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(TOUT, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)      'C => K   TempOutTS
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
                 my_strValueName = "VapFrcTS"
                 ' YC5 is the outlet vapour fraction. It decides which property sets are written
                 ' for the outlet point.
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = YC5
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
                 my_strValueName = "HtLdEnthTS"
                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 0
-                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
                 'Save liquid properties in the outlet
@@ -434,23 +434,23 @@ Partial Public Class CAcxFileConvertor
                         If (CC1 <> 0) And (CC2 <> 0) Then   'The liquid specific heat capacity
                             my_strValueName = "SpHtLiqTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TOUT, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK) 'kJ/kg*C => J/(kg*K)   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
                         If (UU1 <> 0) And (UU2 <> 0) Then    'The liquid dynamic viscosity
                             my_strValueName = "ViscLiqTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Liquid(TOUT, Log(UU1), Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)  'mPas => Pas   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
                         If (KK1 <> 0) And (KK2 <> 0) Then    'The liquid thermal conductivity
                             my_strValueName = "ThCoLiqTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TOUT, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)      '(W/(m*C)) => (W/(m*K))   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
                         If (RR1 <> 0 And RR2 <> 0) Then 'The liquid density
                             my_strValueName = "DensLiqTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(1 / Formula_Liquid(TOUT, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)
                             '(kg/m^3) => (kg/m^3)  
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
                     End If
                 End If
@@ -462,26 +462,26 @@ Partial Public Class CAcxFileConvertor
                         If (CC4 <> 0) And (CC5 <> 0) Then        'The vapor specific heat capacity
                             my_strValueName = "SpHtVapTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TOUT, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK) 'kJ/kg*C =>J/(kg*K)   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
 
                         If (UU4 <> 0) And (UU5 <> 0) Then        'The Vapor dynamic viscosity
                             my_strValueName = "ViscVapTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Vapor(TOUT, Log(UU4), Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)    'mPas => Pas   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
 
                         If (KK4 <> 0) And (KK5 <> 0) Then          'The vapor thermal conductivity
                             my_strValueName = "ThCoVapTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TOUT, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)     '(W/(m*C)) => (W/(m*K))   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
 
                         'The vapor density
                         If (PP1 <> 0 And TT4 <> 0 And TT5 <> 0 And MW4 <> 0 And MW5 <> 0) Then
                             my_strValueName = "DensVapTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 1 / Formula_Vapor(TOUT, 1 / Density_SI(TT4, MW4, PP1), 1 / Density_SI(TT5, MW5, PP1))
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
                         my_strValueName = "MolWtVapTS"
                         If (MW4 <> 0) And (MW5 <> 0) Then       'The vapor molar weight
@@ -499,7 +499,7 @@ Partial Public Class CAcxFileConvertor
                             End If  'kg/kmol   
                         End If
 
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
                 End If
 
@@ -513,43 +513,43 @@ Partial Public Class CAcxFileConvertor
 
                     my_strValueName = "TempTS"
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(TC1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)      'C => K
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                     my_strValueName = "VapFrcTS"
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 1
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                     my_strValueName = "HtLdEnthTS"
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Enthalpy(QC1), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kg_2_J_kg)      'kJ/kg => J/kg 
                     If TIN < TOUT Then
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = "-" & objApp.Arrays(my_strValueName).szValuesPureSI(ts_num)
                     End If
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                     If (TT4 <> TT5) Then
                         If (CC4 <> 0) And (CC5 <> 0) Then        'The vapor specific heat capacity
                             my_strValueName = "SpHtVapTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TC1, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK) 'kJ/kg*C =>J/(kg*K)   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
 
                         If (UU4 <> 0) And (UU5 <> 0) Then        'The Vapor dynamic viscosity
                             my_strValueName = "ViscVapTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Vapor(TC1, Log(UU4), Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)    'mPas => Pas   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
 
                         If (KK4 <> 0) And (KK5 <> 0) Then          'The vapor thermal conductivity
                             my_strValueName = "ThCoVapTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TC1, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)     '(W/(m*C)) => (W/(m*K))   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
 
                         'The vapor density
                         If (PP1 <> 0 And TT4 <> 0 And TT5 <> 0 And MW4 <> 0 And MW5 <> 0) Then
                             my_strValueName = "DensVapTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 1 / Formula_Vapor(TC1, 1 / Density_SI(TT4, MW4, PP1), 1 / Density_SI(TT5, MW5, PP1))
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
                         my_strValueName = "MolWtVapTS"
                         If (MW4 <> 0) And (MW5 <> 0) Then       'The vapor molar weight
@@ -561,7 +561,7 @@ Partial Public Class CAcxFileConvertor
                             End If  'kg/kmol   
                         End If
 
-                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                        objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                     End If
                 End If
 
@@ -575,20 +575,20 @@ Partial Public Class CAcxFileConvertor
 
                     my_strValueName = "TempTS"
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(TC2, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)      'C => K
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                     my_strValueName = "VapFrcTS"
                     ' YC2 controls the liquid and vapour blocks for this point in the same way YC1
                     ' does for the inlet.
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = YC2
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                     my_strValueName = "HtLdEnthTS"
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Enthalpy(QC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kg_2_J_kg)      'kJ/kg => J/kg 
                     If TIN < TOUT Then
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = "-" & objApp.Arrays(my_strValueName).szValuesPureSI(ts_num)
                     End If
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
                     'Save liquid properties in stream 2
@@ -599,26 +599,26 @@ Partial Public Class CAcxFileConvertor
                             If (CC1 <> 0) And (CC2 <> 0) Then        'The liquid specific heat capacity
                                 my_strValueName = "SpHtLiqTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TC2, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK)  'kJ/kg*C =>J/(kg*K)   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
 
                             If (UU1 <> 0) And (UU2 <> 0) Then        'The liquid dynamic viscosity
                                 my_strValueName = "ViscLiqTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Liquid(TC2, Log(UU1), Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)   'mPas => Pas   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
 
                             If (KK1 <> 0) And (KK2 <> 0) Then        'The liquid thermal conductivity
                                 my_strValueName = "ThCoLiqTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TC2, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK) '(W/(m*C)) => (W/(mK))   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
 
                             If (RR1 <> 0 And RR2 <> 0) Then      'The liquid density
                                 my_strValueName = "DensLiqTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(1 / Formula_Liquid(TC2, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)
                                 '(kg/m^3) => (kg/m^3)  
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                         End If
                     End If
@@ -628,26 +628,26 @@ Partial Public Class CAcxFileConvertor
                             If (CC4 <> 0) And (CC5 <> 0) Then        'The vapor specific heat capacity
                                 my_strValueName = "SpHtVapTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TC2, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK)     'kJ/kg*C => J/(kg*K)   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
 
                             If (UU4 <> 0) And (UU5 <> 0) Then       'The Vapor dynamic viscosity
                                 my_strValueName = "ViscVapTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Vapor(TC2, Log(UU4), Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)   'mPas => Pas   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
 
                             If (KK4 <> 0) And (KK5 <> 0) Then       'The vapor thermal conductivity
                                 my_strValueName = "ThCoVapTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TC2, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK) '(W/(m*C)) => (W/(m*K))   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
 
                             'The vapor density
                             If (PP1 <> 0 And TT4 <> 0 And TT5 <> 0 And MW4 <> 0 And MW5 <> 0) Then
                                 my_strValueName = "DensVapTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 1 / Formula_Vapor(TC2, 1 / Density_SI(TT4, MW4, PP1), 1 / Density_SI(TT5, MW5, PP1))
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                             my_strValueName = "MolWtVapTS"
                             If (MW4 <> 0) And (MW5 <> 0) Then       'The vapor molar weight
@@ -663,7 +663,7 @@ Partial Public Class CAcxFileConvertor
                                 End If  'kg/kmol   
                             End If
 
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
                     End If
                 End If
@@ -679,11 +679,11 @@ Partial Public Class CAcxFileConvertor
 
                     my_strValueName = "TempTS"
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(TC3, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)      'C => K
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                     my_strValueName = "VapFrcTS"
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = YC3
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
                     my_strValueName = "HtLdEnthTS"
@@ -691,7 +691,7 @@ Partial Public Class CAcxFileConvertor
                     If TIN < TOUT Then
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = "-" & objApp.Arrays(my_strValueName).szValuesPureSI(ts_num)
                     End If
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                     'Save liquid properties in stream 3
 
@@ -701,23 +701,23 @@ Partial Public Class CAcxFileConvertor
                             If (CC1 <> 0) And (CC2 <> 0) Then        'The liquid specific heat capacity
                                 my_strValueName = "SpHtLiqTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TC3, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK) 'kJ/kg*C =>J/(kg*K)   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                             If (UU1 <> 0) And (UU2 <> 0) Then        'The liquid dynamic viscosity
                                 my_strValueName = "ViscLiqTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Liquid(TC3, Log(UU1), Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)  'mPas => Pas   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                             If (KK1 <> 0) And (KK2 <> 0) Then        'The liquid thermal conductivity
                                 my_strValueName = "ThCoLiqTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TC3, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)    '(W/(m*C)) => (W/(m*K))   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                             If (RR1 <> 0 And RR2 <> 0) Then
                                 my_strValueName = "DensLiqTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(1 / Formula_Liquid(TC3, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)
                                 '(kg/m^3) => (kg/m^3)  
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                         End If
                     End If
@@ -728,17 +728,17 @@ Partial Public Class CAcxFileConvertor
                             If (CC4 <> 0) And (CC5 <> 0) Then        'The vapor specific heat capacity
                                 my_strValueName = "SpHtVapTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TC3, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK) 'kJ/kg*C => J/(kg*K)   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                             If (UU4 <> 0) And (UU5 <> 0) Then    'The vapor dynamic viscosity
                                 my_strValueName = "ViscVapTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Vapor(TC3, Log(UU4), Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)  'mPas => Pas   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                             If (KK4 <> 0) And (KK5 <> 0) Then    'The vapor thermal conductivity
                                 my_strValueName = "ThCoVapTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TC3, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)   '(W/(m*C)) => (W/(m*K))   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
 
                             'The vapor density
@@ -746,7 +746,7 @@ Partial Public Class CAcxFileConvertor
                             If (PP1 <> 0 And TT4 <> 0 And TT5 <> 0 And MW4 <> 0 And MW5 <> 0) Then
                                 my_strValueName = "DensVapTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 1 / Formula_Vapor(TC3, 1 / Density_SI(TT4, MW4, PP1), 1 / Density_SI(TT5, MW5, PP1))
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                             my_strValueName = "MolWtVapTS"
                             If (MW4 <> 0) And (MW5 <> 0) Then       'The vapor molar weight
@@ -764,7 +764,7 @@ Partial Public Class CAcxFileConvertor
                                 'kg/kmol  
                             End If
 
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
                         End If
@@ -780,11 +780,11 @@ Partial Public Class CAcxFileConvertor
 
                     my_strValueName = "TempTS"
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(TC4, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)      'C => K
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                     my_strValueName = "VapFrcTS"
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = YC4
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
                     my_strValueName = "HtLdEnthTS"
@@ -792,7 +792,7 @@ Partial Public Class CAcxFileConvertor
                     If TIN < TOUT Then
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = "-" & objApp.Arrays(my_strValueName).szValuesPureSI(ts_num)
                     End If
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                     'Save liquid properties in stream 4
 
@@ -801,23 +801,23 @@ Partial Public Class CAcxFileConvertor
                             If (CC1 <> 0) And (CC2 <> 0) Then            'The liquid specific heat capacity
                                 my_strValueName = "SpHtLiqTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TC4, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK)     'kJ/kg*C => J/(kg*K)   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                             If (UU1 <> 0) And (UU2 <> 0) Then            'The liquid dynamic viscosity
                                 my_strValueName = "ViscLiqTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Liquid(TC4, Log(UU1), Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)    'mPas => Pas   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                             If (KK1 <> 0) And (KK2 <> 0) Then                'The liquid thermal conductivity
                                 my_strValueName = "ThCoLiqTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TC4, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)     '(W/(m*C)) => (W/(m*K))   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                             If (RR1 <> 0 And RR2 <> 0) Then                     'The liquid density
                                 my_strValueName = "DensLiqTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(1 / Formula_Liquid(TC4, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)
                                 '(kg/m^3) => (kg/m^3)  
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                         End If
                     End If
@@ -827,24 +827,24 @@ Partial Public Class CAcxFileConvertor
                             If (CC4 <> 0) And (CC5 <> 0) Then         'The vapor specific heat capacity
                                 my_strValueName = "SpHtVapTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TC4, CC4, CC5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK)   'kJ/kg*C => J/(kg*K)   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                             If (UU4 <> 0) And (UU5 <> 0) Then           'The vapor dynamic viscosity
                                 my_strValueName = "ViscVapTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Vapor(TC4, Log(UU4), Log(UU5))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)   'mPas => Pas   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                             If (KK4 <> 0) And (KK5 <> 0) Then                   'The vapor thermal conductivity
                                 my_strValueName = "ThCoVapTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Vapor(TC4, KK4, KK5), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)   '(W/(m*C)) => (W/(m*K))   
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
 
                             'The vapor density
                             If (PP1 <> 0 And TT4 <> 0 And TT5 <> 0 And MW4 <> 0 And MW5 <> 0) Then
                                 my_strValueName = "DensVapTS"
                                 objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 1 / Formula_Vapor(TC4, 1 / Density_SI(TT4, MW4, PP1), 1 / Density_SI(TT5, MW5, PP1))
-                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                                objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                             End If
                             my_strValueName = "MolWtVapTS"
                             If (MW4 <> 0) And (MW5 <> 0) Then       'The vapor molar weight
@@ -860,7 +860,7 @@ Partial Public Class CAcxFileConvertor
                                 End If  'kg/kmol
                             End If
 
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                         End If
                     End If
@@ -873,13 +873,13 @@ Partial Public Class CAcxFileConvertor
                     ts_num = ts_num + 1
                     my_strValueName = "TempTS"
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(TC5, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)      'C => K
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                     my_strValueName = "VapFrcTS"
                     ' The TC5 point is fixed as all liquid. Only liquid properties are written for
                     ' it, with no vapour-fraction check.
                     objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = 0
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
                     my_strValueName = "HtLdEnthTS"
@@ -887,7 +887,7 @@ Partial Public Class CAcxFileConvertor
                     If TIN < TOUT Then
                         objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = "-" & objApp.Arrays(my_strValueName).szValuesPureSI(ts_num)
                     End If
-                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                    objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
                     'add liquid properties in stream 5
@@ -898,24 +898,24 @@ Partial Public Class CAcxFileConvertor
                         If (CC1 <> 0) And (CC2 <> 0) Then       'The liquid specific heat capacity
                             my_strValueName = "SpHtLiqTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TC5, CC1, CC2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK)     'kJ/kg*C => J/(kg*K)   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
                         If (UU1 <> 0) And (UU2 <> 0) Then       'The liquid dynamic viscosity
                             my_strValueName = "ViscLiqTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Exp(Formula_Liquid(TC5, Log(UU1), Log(UU2))), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)  'mPas => Pas   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                         End If
                         If (KK1 <> 0) And (KK2 <> 0) Then           'The liquid thermal conductivity
                             my_strValueName = "ThCoLiqTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(Formula_Liquid(TC5, KK1, KK2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)   '(W/(m*C)) => (W/(m*K))   
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
                         If ((RR1 <> 0) And (RR2 <> 0)) Then  'The liquid density
                             my_strValueName = "DensLiqTS"
                             objApp.Arrays(my_strValueName).szValuesPureSI(ts_num) = objUnitConvert.UnitConvert(1 / Formula_Liquid(TC5, 1 / RR1, 1 / RR2), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)
                             '(kg/m^3) => (kg/m^3)  
-                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                            objApp.Arrays(my_strValueName).Source(ts_num) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                         End If
                     End If
 
@@ -927,7 +927,7 @@ Partial Public Class CAcxFileConvertor
             ' Allowable pressure drop is always written, even when it is 0. For example, 50 kPa is
             ' stored as 50000 Pa.
             objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_sp, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)        'kPa => Pa
-            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
             'Save the flow-related input
@@ -935,14 +935,14 @@ Partial Public Class CAcxFileConvertor
             If i_fdiamx <> 0 Then   'Only save if there's data 
                 my_strValueName = "FanOD"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_fdiamx, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)        'mm => m
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
 
             If i_del <> 0 Then
                 my_strValueName = "TwistTapeThk"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_del, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)    'mm => m
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
 
@@ -952,7 +952,7 @@ Partial Public Class CAcxFileConvertor
                 ' 25.4 mm + 2 x 15.9 mm = 57.2 mm, stored as 0.0572 m. Only i_dto is checked, so a
                 ' zero i_fh stores the bare tube diameter.
                 objApp.Arrays(my_strValueName).szValuesPureSI(1) = objUnitConvert.UnitConvert(i_dto + 2 * i_fh, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)    'mm => m
-                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_dto <> 0 Then
@@ -961,7 +961,7 @@ Partial Public Class CAcxFileConvertor
                 ' 5 x (25.4 - 2 x 2.1) = 106 mm, stored as 0.106 m. Only i_dto is checked, so a
                 ' zero i_ytwist stores a pitch of 0.
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_ytwist * (i_dto - 2 * i_xt), GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)        'mm => m
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_bunmx <> 0 Then   'Only save if there's data 
@@ -969,26 +969,26 @@ Partial Public Class CAcxFileConvertor
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_bunmx, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m_2_m)        'm => m
                 ' The unit conversion is metre to metre. The value passes through UnitConvert only
                 ' to keep the same call form as the other entries.
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_baymx <> 0 Then   'Only save if there's data 
                 my_strValueName = "BayWidMax"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_baymx, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m_2_m)        'm => m
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
 
             If i_dto <> 0 Then
                 my_strValueName = "TubeOD"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_dto, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)        'mm => m
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_dto <> 0 Then
                 my_strValueName = "arTubeOD"
                 objApp.Arrays(my_strValueName).szValuesPureSI(1) = objUnitConvert.UnitConvert(i_dto, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)         'mm => m
-                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             End If
 
@@ -997,43 +997,43 @@ Partial Public Class CAcxFileConvertor
             ' The tube OD entries are skipped when their value is 0.
             my_strValueName = "TubeWallThk"
             objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_xt, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)           'mm => m
-            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             my_strValueName = "arTubeWallThk"
             objApp.Arrays(my_strValueName).szValuesPureSI(1) = objUnitConvert.UnitConvert(i_xt, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)          'mm => m
-            objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
             If i_L <> 0 Then
                 my_strValueName = "TubeLng"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_L, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m_2_m)        'm => m
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
 
             If i_pt <> 0 Then   'Only save if there's data 
                 my_strValueName = "TubePitFR"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_pt, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)       'mm => m
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
 
             If i_tubek <> 0 Then
                 my_strValueName = "TubeThCo"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_tubek, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)      '(W/(m*C)) => (W/(m*K))
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_ft <> 0 Then
                 my_strValueName = "FinThk"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_ft, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)      'mm => m
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_ft <> 0 Then
                 my_strValueName = "arFinThk"
                 objApp.Arrays(my_strValueName).szValuesPureSI(1) = objUnitConvert.UnitConvert(i_ft, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)         'mm => m
-                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_nf <> 0 Then
@@ -1041,31 +1041,31 @@ Partial Public Class CAcxFileConvertor
                 ' Fins per millimetre become fins per metre, for example 0.433 becomes 433.
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_nf, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_fins_mm_2_fins_m)
                 '   (1 / mm) => (1 / m)
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_nf <> 0 Then
                 my_strValueName = "arFinFrequency"
                 objApp.Arrays(my_strValueName).szValuesPureSI(1) = objUnitConvert.UnitConvert(i_nf, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_fins_mm_2_fins_m)       '   (1 / mm) => (1 / m)
-                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
 
             If i_fink <> 0 Then
                 my_strValueName = "arTubeFinThCo"
                 objApp.Arrays(my_strValueName).szValuesPureSI(1) = objUnitConvert.UnitConvert(i_fink, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)    '(W/(m*C)) => (W/(m*K))   
-                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             my_strValueName = "TempAirInlet"
             ' Air inlet temperature is always written, so a zero input is stored as 273.15 K.
             objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_tgin, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)     'C => K
-            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             If i_vfs <> 0 Then
                 my_strValueName = "VelXside"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_vfs, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m_s_2_m_s)     '(m/s) => (m/s)
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             'save inlet gas mass flow rate
@@ -1077,7 +1077,7 @@ Partial Public Class CAcxFileConvertor
                 my_strValueName = "FlRaAirSide"
 
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(dFlRaAirSide, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_h_2_kg_s)                    'kg/h => kg/s
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             End If
 
@@ -1088,7 +1088,7 @@ Partial Public Class CAcxFileConvertor
                 my_strValueName = "InletGaugePres"
 
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(dInletGaugePres, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)                    'kPa => Pa
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             End If
 
@@ -1096,14 +1096,14 @@ Partial Public Class CAcxFileConvertor
             If i_fdiamx <> 0 Then   'Only save if there's data 
                 my_strValueName = "FanOD"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_fdiamx, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)        'mm => m
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
 
             If (i_dpwrmx <> 0) Then  'Only save if there's data       
                 my_strValueName = "FanPwMax"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_dpwrmx, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kw_2_W)      'kw => W
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_diain <> 0 Then   'Only save if there's data 
@@ -1112,20 +1112,20 @@ Partial Public Class CAcxFileConvertor
                 my_strValueName = "NozActualODTS"
                 'NozActualODTS  the first one is tube side and the second one is inside drum
                 objApp.Arrays(my_strValueName).szValuesPureSI(1) = objUnitConvert.UnitConvert(i_diain, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)        'mm => m
-                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If i_diaout <> 0 Then   'Only save if there's data 
                 my_strValueName = "NozActualODTS"
                 'NozActualODTS  the first one is tube side and the second one is inside drum
                 objApp.Arrays(my_strValueName).szValuesPureSI(2) = objUnitConvert.UnitConvert(i_diaout, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)        'mm => m
-                objApp.Arrays(my_strValueName).Source(2) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(2) = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If dTubePitRD <> 0 Then
                 my_strValueName = "TubePitRD"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(dTubePitRD, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)        'mm => m
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             'Save foul thick
@@ -1133,7 +1133,7 @@ Partial Public Class CAcxFileConvertor
             my_strValueName = "TubesideFoulThk"
             ' Fouling thickness is written even when it is 0.
             objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_flthk, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)         'mm => m
-            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
             'Save twist tape thickness
@@ -1141,14 +1141,14 @@ Partial Public Class CAcxFileConvertor
             If i_del <> 0 Then
                 my_strValueName = "TwistTapeThk"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_del, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)   'mm => m
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             'Save tubein tube pitch 
             If (i_pt <> 0) Then
                 my_strValueName = "TubePitFR"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_pt, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)       'mm => m
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             End If
 
@@ -1156,38 +1156,38 @@ Partial Public Class CAcxFileConvertor
             If (i_ft <> 0) Then
                 my_strValueName = "FinThk"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_ft, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)      'mm => m
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If (i_ft <> 0) Then
                 my_strValueName = "arFinThk"
                 objApp.Arrays(my_strValueName).szValuesPureSI(1) = objUnitConvert.UnitConvert(i_ft, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)         'mm => m
-                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
 
             my_strValueName = "TempOT"
             ' Both TempOT entries are always written, so a zero temperature is stored as 273.15 K.
             objApp.Arrays(my_strValueName).szValuesPureSI(1) = objUnitConvert.UnitConvert(dTempOT_1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)     'C => K
-            objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
             If dSpHtVapOT_1 <> 0 Then
 
                 my_strValueName = "SpHtVapOT"
                 objApp.Arrays(my_strValueName).szValuesPureSI(1) = objUnitConvert.UnitConvert(dSpHtVapOT_1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK)    'kJ/kg*C => J/kg*K   
-                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 ' NumCurvOT and VapFrcOT(1) are set only when dSpHtVapOT_1 is nonzero. With a zero
                 ' first specific heat, neither is written, even if viscosity or conductivity is
                 ' given.
                 my_strValueName = "NumCurvOT"
                 objApp.Scalars(my_strValueName).ValuePureSI = "1"
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 my_strValueName = "VapFrcOT"
                 objApp.Arrays(my_strValueName).szValuesPureSI(1) = "1"
-                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             End If
 
@@ -1195,45 +1195,45 @@ Partial Public Class CAcxFileConvertor
 
                 my_strValueName = "ViscVapOT"
                 objApp.Arrays(my_strValueName).szValuesPureSI(1) = objUnitConvert.UnitConvert(dViscVapOT_1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)      'mPas => Pas   
-                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If dThCoVapOT_1 <> 0 Then
 
                 my_strValueName = "ThCoVapOT"
                 objApp.Arrays(my_strValueName).szValuesPureSI(1) = objUnitConvert.UnitConvert(dThCoVapOT_1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)    '(W/(m*C)) => (W/(m*K))   
-                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             my_strValueName = "TempOT"
             objApp.Arrays(my_strValueName).szValuesPureSI(2) = objUnitConvert.UnitConvert(dTempOT_2, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)      'C => K   
-            objApp.Arrays(my_strValueName).Source(2) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Arrays(my_strValueName).Source(2) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             If dSpHtVapOT_2 <> 0 Then
 
                 my_strValueName = "SpHtVapOT"
                 objApp.Arrays(my_strValueName).szValuesPureSI(2) = objUnitConvert.UnitConvert(dSpHtVapOT_2, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kJ_kgC_2_J_kgK)      'kJ/kg*C => J/kg*K   
-                objApp.Arrays(my_strValueName).Source(2) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(2) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
                 ' The second point's vapour fraction is set only when its specific heat is given.
                 ' NumCurvOT is not touched here.
                 my_strValueName = "VapFrcOT"
                 objApp.Arrays(my_strValueName).szValuesPureSI(2) = "1"
-                objApp.Arrays(my_strValueName).Source(2) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(2) = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If dViscVapOT_2 <> 0 Then
 
                 my_strValueName = "ViscVapOT"
                 objApp.Arrays(my_strValueName).szValuesPureSI(2) = objUnitConvert.UnitConvert(dViscVapOT_2, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)  'mPas => Pas   
-                objApp.Arrays(my_strValueName).Source(2) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(2) = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If dThCoVapOT_2 <> 0 Then
 
                 my_strValueName = "ThCoVapOT"
                 objApp.Arrays(my_strValueName).szValuesPureSI(2) = objUnitConvert.UnitConvert(dThCoVapOT_2, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)      '(W/(m*C)) => (W/(m*K))   
-                objApp.Arrays(my_strValueName).Source(2) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Arrays(my_strValueName).Source(2) = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             If WT <> 0 Then 'Only save data if there's data
@@ -1242,12 +1242,12 @@ Partial Public Class CAcxFileConvertor
                 ' Tube-side flow goes from kg/h to kg/s, for example 7200 kg/h is stored as 2
                 ' kg/s.
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(WT, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_h_2_kg_s)                'kg/h => kg/s
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             my_strValueName = "TempInTS"
             objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(TIN, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)     'C => K
-            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             ' Operating pressure is written only when nonzero. PP1 also gates every vapour density
             ' above.
@@ -1255,54 +1255,54 @@ Partial Public Class CAcxFileConvertor
 
                 my_strValueName = "PresOperInTS"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(PP1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)                    'kPa => Pa
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             End If
 
             my_strValueName = "TempOutTS"
             objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(TOUT, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)     'C => K 
-            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             If PD <> 0 Then
                 my_strValueName = "EstPrDrTS"
                 objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(PD, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)                    'kPa => Pa
-                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+                objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
 
             my_strValueName = "FoulResTS"
             ' A fouling resistance per degree Celsius has the same size per kelvin, so the number
             ' stays the same, for example 0.0002 m2 C/W is stored as 0.0002 m2 K/W.
             objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_rfi, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m2c_w_2_m2K_W)      '(m2 * C/W) => (m2 * K/W)
-            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             my_strValueName = "AltdAbvSea"
             objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_elev, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m_2_m)      'm => m
-            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
             my_strValueName = "HTCSpecOT"
             ' Written even when 0, as are the fouling resistances and the altitude.
             objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_zhob, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)     '(W/(m2*C)) => (W/(m2 * K))
-            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             my_strValueName = "FoulResOT"
             objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_rfo, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_m2c_w_2_m2K_W)      '(m2 * C/W) => (m2 * K/W)
-            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
             ' The one inside coefficient i_zhi is written to the vapour, two-phase and liquid
             ' tube-side entries alike.
             my_strValueName = "HTCSpecVapTS"
             objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_zhi, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)       '(W/(m2*C)) => (W/(m2*K))
-            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             my_strValueName = "HTCSpec2pTS"
             objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_zhi, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)       '(W/(m2*C)) => (W/(m2*K))
-            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             my_strValueName = "HTCSpecLiqTS"
             objApp.Scalars(my_strValueName).ValuePureSI = objUnitConvert.UnitConvert(i_zhi, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)       '(W/(m2*C)) => (W/(m2*K))
-            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Scalars(my_strValueName).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             ' Points are appended in a fixed order: inlet, outlet, TC1, then TC2 to TC5. This is
             ' not temperature order. All three calls get ts_num, the number of points written, so
@@ -1325,7 +1325,7 @@ Partial Public Class CAcxFileConvertor
             ' Unlike PresOperInTS, this entry has no PP1 <> 0 check, so a zero inlet pressure is
             ' stored as 0 Pa. It goes to index 1, which is the first curve.
             objApp.Arrays(my_strValueName).szValuesPureSI(1) = objUnitConvert.UnitConvert(PP1, GlobalEDR.ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)                    'kPa => Pa
-            objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.rwATVUserInput
+            objApp.Arrays(my_strValueName).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             ' Cleared before saving, so a failure inside SaveApp produces an error message with no
             ' entry name after it.

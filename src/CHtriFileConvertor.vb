@@ -471,86 +471,86 @@ Public Class CHtriFileConvertor
 
             aspenId = "FluidNamCS"
             ObjApp.Scalars.Item(aspenId).Value("") = coldStreamName
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
         End If
         If coldStreamFlowRate <> 0 Then
             aspenId = "FlRaCS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(coldStreamFlowRate, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_hr_2_kg_s)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If coldStreamInPress <> 0 Then
             aspenId = "PresOperInCS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(coldStreamInPress, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If coldStreamOutPress <> 0 Then
             aspenId = "PresOperOutCS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(coldStreamOutPress, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If coldStreamInTemp <> 0 Then
             aspenId = "TempInCS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(coldStreamInTemp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If coldStreamOutTemp <> 0 Then
             aspenId = "TempOutCS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(coldStreamOutTemp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
 
         If coldStreamInPhaseFrac <> 0 Then
             aspenId = "VapFrcInCS"
             ObjApp.Scalars.Item(aspenId).Value("") = coldStreamInPhaseFrac
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If coldStreamOutPhaseFrac <> 0 Then
             aspenId = "VapFrcOutCS"
             ObjApp.Scalars.Item(aspenId).Value("") = coldStreamOutPhaseFrac
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
 
         If hotStreamName <> "" Then
             aspenId = "FluidNamHS"
             ObjApp.Scalars.Item(aspenId).Value("") = hotStreamName
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If hotStreamFlowRate <> 0 Then
             aspenId = "FlRaHS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(hotStreamFlowRate, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_hr_2_kg_s)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If hotStreamInPress <> 0 Then
             aspenId = "PresOperInHS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(hotStreamInPress, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If hotStreamOutPress <> 0 Then
             aspenId = "PresOperOutHS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(hotStreamOutPress, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If hotStreamInTemp <> 0 Then
             aspenId = "TempInHS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(hotStreamInTemp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If hotStreamOutTemp <> 0 Then
             aspenId = "TempOutHS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(hotStreamOutTemp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
 
         If hotStreamInPhaseFrac <> 0 Then
             aspenId = "VapFrcInHS"
             ObjApp.Scalars.Item(aspenId).Value("") = hotStreamInPhaseFrac
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If hotStreamOutPhaseFrac <> 0 Then
             aspenId = "VapFrcOutHS"
             ObjApp.Scalars.Item(aspenId).Value("") = hotStreamOutPhaseFrac
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
     End Sub
 
@@ -602,7 +602,7 @@ Public Class CHtriFileConvertor
     Private Sub saveCaseDetails(ByRef ObjApp As ATVDataServer.ATVApp, ByRef aspenId As String)
         aspenId = "TascProgMode"
         ObjApp.Scalars.Item(aspenId).ValuePureSI = 2
-        ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+        ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
 
         ' Process conditions are written first. The allowable pressure drop and fouling values
@@ -613,7 +613,7 @@ Public Class CHtriFileConvertor
         ' the one picked by hotSideType.
         aspenId = "PrDrAlloHS"
         ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(shellSide_AllowPressDrop, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
-        ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+        ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
         ' The test is exact and case-sensitive. Only "shell" puts the hot stream on the shell
         ' side. Any other text, "Shell" included, takes the Else branch, which swaps the shell
@@ -621,35 +621,35 @@ Public Class CHtriFileConvertor
         If hotSideType = "shell" Then
             aspenId = "PrDrAlloHS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(shellSide_AllowPressDrop, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             aspenId = "PrDrAlloCS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeSide_AllowPressDrop, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             aspenId = "FoulResHS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(shellFoulingFactor, ENUM_UNIT_CONVERT_TYPE.enum_Unit_hrft2F_Btu_2_m2K_W)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             aspenId = "FoulResCS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeFoulingFactor, ENUM_UNIT_CONVERT_TYPE.enum_Unit_hrft2F_Btu_2_m2K_W)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         Else
             aspenId = "PrDrAlloCS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(shellSide_AllowPressDrop, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             aspenId = "PrDrAlloHS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeSide_AllowPressDrop, ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             aspenId = "FoulResCS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(shellFoulingFactor, ENUM_UNIT_CONVERT_TYPE.enum_Unit_hrft2F_Btu_2_m2K_W)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
             aspenId = "FoulResHS"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeFoulingFactor, ENUM_UNIT_CONVERT_TYPE.enum_Unit_hrft2F_Btu_2_m2K_W)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
 
         ' The cold stream comes first (index 0, CS items), then the hot stream (index 1, HS
@@ -1649,12 +1649,12 @@ Public Class CHtriFileConvertor
         If totalStraightLength <> 0 Then
             aspenId = "TubeLng"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(totalStraightLength, ENUM_UNIT_CONVERT_TYPE.enum_Unit_ft_2_m)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If totalNumTubes <> 0 Then
             aspenId = "TubeNum"
             ObjApp.Scalars.Item(aspenId).Value("") = totalNumTubes
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If tubeExtChar <> "" Then
             aspenId = "TubeType"
@@ -1663,31 +1663,31 @@ Public Class CHtriFileConvertor
             If tubeExtChar = "Plain" Then
                 ObjApp.Scalars.Item(aspenId).Value("") = 1
             End If
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If tubeOutDia <> 0 Then
             aspenId = "TubeOD"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeOutDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If tubeThickness <> 0 Then
             aspenId = "TubeWallThk"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeThickness, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If tubePitchRatio <> 0 Then
             aspenId = "TubePitch"
             ' Pitch is written as a length, the ratio times the tube OD. For example, 1.25 x 0.019
             ' = 0.02375. If no OD was read, the pitch written is 0.
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubePitchRatio * tubeOutDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If tubePattern <> "" Then
             aspenId = "TubePattern"
             ' The first two characters of the pattern text are read as a number, so text starting
             ' "45" gives 45. Text that does not start with digits gives 0.
             ObjApp.Scalars.Item(aspenId).Value("") = Val(Left(tubePattern, 2))
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If frontEndType <> "" Then
             aspenId = "HdFrType"
@@ -1708,7 +1708,7 @@ Public Class CHtriFileConvertor
             End If
             ' A letter outside A, B, C, N and D sets no value, but the item is still marked as
             ' input. The rear-end and shell-type maps below follow the same rule.
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If rearEndType <> "" Then
             ' Only the first letter of the rear-end type is used for the mapping below.
@@ -1738,7 +1738,7 @@ Public Class CHtriFileConvertor
             If rearEndType = "W" Then
                 ObjApp.Scalars.Item(aspenId).Value("") = 8
             End If
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If shellType <> "" Then
             aspenId = "ShlType"
@@ -1766,7 +1766,7 @@ Public Class CHtriFileConvertor
             If shellType = "X" Then
                 ObjApp.Scalars.Item(aspenId).Value("") = 8
             End If
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If exchangerPos <> "" Then
             aspenId = "ExchPosi"
@@ -1776,7 +1776,7 @@ Public Class CHtriFileConvertor
             If exchangerPos = "Vertical" Then
                 ObjApp.Scalars.Item(aspenId).Value("") = 2
             End If
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         ' This is written only for an E shell. Exactly "countercurrent" gives 1, and any other
         ' flow direction, or none, gives 2.
@@ -1791,7 +1791,7 @@ Public Class CHtriFileConvertor
         If shellInDia <> 0 Then
             aspenId = "ShlID"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(shellInDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If tubeSheetType <> "" Then
             aspenId = "TshType"
@@ -1810,16 +1810,16 @@ Public Class CHtriFileConvertor
             If InStr(1, tubeSheetType, "non-connected gap", vbTextCompare) Then
                 ObjApp.Scalars.Item(aspenId).Value("") = 4
             End If
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         ' Only one thickness is read, so the front and rear tubesheets get the same value.
         If tubeSheetThickness <> 0 Then
             aspenId = "TshFrThk"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeSheetThickness, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             aspenId = "TshReThk"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeSheetThickness, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If baffleType <> "" Then
             aspenId = "BafType"
@@ -1837,7 +1837,7 @@ Public Class CHtriFileConvertor
             If InStr(1, baffleType, "rod", vbTextCompare) Then
                 ObjApp.Scalars.Item(aspenId).Value("") = 4
             End If
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         ' Baffle cut is written only for baffle types containing "single". It is passed on as the
         ' percentage read.
@@ -1845,38 +1845,38 @@ Public Class CHtriFileConvertor
             If baffleCutHeightDiameterPercent <> 0 Then
                 aspenId = "BafCutPerc"
                 ObjApp.Scalars.Item(aspenId).ValuePureSI = baffleCutHeightDiameterPercent
-                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
         End If
         If baffleThickness <> 0 Then
             aspenId = "BafThk"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(baffleThickness, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If baffleSpacing <> 0 Then
             aspenId = "BafSpcCC"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(baffleSpacing, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If inletBaffleSpacing <> 0 Then
             aspenId = "BafSpcIn"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(inletBaffleSpacing, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If shellBaffleClearance <> 0 Then
             aspenId = "ClrBafShl"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(shellBaffleClearance, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If tubeBaffleClearance <> 0 Then
             aspenId = "ClrBafTube"
             ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(tubeBaffleClearance, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If numberTubePassPerShell <> 0 Then
             aspenId = "TubePassNum"
             ObjApp.Scalars.Item(aspenId).Value("") = numberTubePassPerShell
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If tubePassLayout <> "" Then
             aspenId = "TubePassLayout"
@@ -1890,64 +1890,64 @@ Public Class CHtriFileConvertor
             If InStr(1, tubePassLayout, "ribbon", vbTextCompare) Then
                 ObjApp.Scalars.Item(aspenId).Value("") = 3
             End If
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If numberSealStripPair <> 0 Then
             aspenId = "SealStripNum"
             ObjApp.Scalars.Item(aspenId).Value("") = numberSealStripPair
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If numberTubeRemovalTieRod <> 0 Then
             aspenId = "TieRodNum"
             ObjApp.Scalars.Item(aspenId).Value("") = numberTubeRemovalTieRod
-            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If shellInletNozzleInDia <> 0 Then
             aspenId = "NozActualIDSS"
             ' The target nozzle arrays are 1-based: 1 is inlet, 2 outlet and 3 drain. SS items are
             ' shell side and TS items tube side.
             ObjApp.Arrays.Item(aspenId).ValuesPureSI(1) = ToSI(shellInletNozzleInDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Arrays.Item(aspenId).Source(1) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Arrays.Item(aspenId).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If shellOutletNozzleInDia <> 0 Then
             aspenId = "NozActualIDSS"
             ObjApp.Arrays.Item(aspenId).ValuesPureSI(2) = ToSI(shellOutletNozzleInDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Arrays.Item(aspenId).Source(2) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Arrays.Item(aspenId).Source(2) = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If shellDrainNozzleInDia <> 0 Then
             aspenId = "NozActualIDSS"
             ObjApp.Arrays.Item(aspenId).ValuesPureSI(3) = ToSI(shellDrainNozzleInDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Arrays.Item(aspenId).Source(3) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Arrays.Item(aspenId).Source(3) = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If tubeInletNozzleInDia <> 0 Then
             aspenId = "NozActualIDTS"
             ObjApp.Arrays.Item(aspenId).ValuesPureSI(1) = ToSI(tubeInletNozzleInDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Arrays.Item(aspenId).Source(1) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Arrays.Item(aspenId).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If tubeOutletNozzleInDia <> 0 Then
             aspenId = "NozActualIDTS"
             ObjApp.Arrays.Item(aspenId).ValuesPureSI(2) = ToSI(tubeOutletNozzleInDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Arrays.Item(aspenId).Source(2) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Arrays.Item(aspenId).Source(2) = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If tubeDrainNozzleInDia <> 0 Then
             aspenId = "NozActualIDTS"
             ObjApp.Arrays.Item(aspenId).ValuesPureSI(3) = ToSI(tubeDrainNozzleInDia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-            ObjApp.Arrays.Item(aspenId).Source(3) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Arrays.Item(aspenId).Source(3) = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If shellInletNozzleNumber <> 0 Then
             aspenId = "NozNumSS"
             ObjApp.Arrays.Item(aspenId).Values(1, "") = shellInletNozzleNumber
-            ObjApp.Arrays.Item(aspenId).Source(1) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Arrays.Item(aspenId).Source(1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If shellOutletNozzleNumber <> 0 Then
             aspenId = "NozNumSS"
             ObjApp.Arrays.Item(aspenId).Values(2, "") = shellOutletNozzleNumber
-            ObjApp.Arrays.Item(aspenId).Source(2) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Arrays.Item(aspenId).Source(2) = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
         If shellDrainNozzleNumber <> 0 Then
             aspenId = "NozNumSS"
             ObjApp.Arrays.Item(aspenId).Values(3, "") = shellDrainNozzleNumber
-            ObjApp.Arrays.Item(aspenId).Source(3) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+            ObjApp.Arrays.Item(aspenId).Source(3) = ATVInterfacesVB.ATVDataSource.ATVUserInput
         End If
 
         '*********************************************
@@ -1955,27 +1955,27 @@ Public Class CHtriFileConvertor
             If impingementProtection(i) Then
                 aspenId = "NozImpTypeSS"
                 ObjApp.Arrays.Item(aspenId).Values(i + 1, "") = 2
-                ObjApp.Arrays.Item(aspenId).Source(i + 1) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                ObjApp.Arrays.Item(aspenId).Source(i + 1) = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
             If InStr(1, impingementProtectionType(i), "circular", vbTextCompare) Then
                 aspenId = "ImpProtType"
                 ObjApp.Scalars.Item(aspenId).Value("") = 1
-                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
             If InStr(1, impingementProtectionType(i), "rectang", vbTextCompare) Then
                 aspenId = "ImpProtType"
                 ObjApp.Scalars.Item(aspenId).Value("") = 2
-                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
             If impingementProtectionOutDia(i) <> 0 Then
                 aspenId = "ImpPltDiam"
                 ObjApp.Scalars.Item(aspenId).ValuePureSI = ToSI(impingementProtectionOutDia(i), ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
             If impingementProtectionThickness(i) <> 0 Then
                 aspenId = "ImpPltThk"
                 ObjApp.Scalars.Item(aspenId).Value("") = ToSI(impingementProtectionThickness(i), ENUM_UNIT_CONVERT_TYPE.enum_Unit_in_2_m)
-                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                ObjApp.Scalars.Item(aspenId).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
         Next
     End Sub
@@ -2002,16 +2002,16 @@ Public Class CHtriFileConvertor
 
         prop_ID = "DBToBeUsed" & strmSuffix
         ObjApp.Scalars.Item(prop_ID).Value("") = 4
-        ObjApp.Scalars.Item(prop_ID).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+        ObjApp.Scalars.Item(prop_ID).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         prop_ID = "TempRangeOpt" & strmSuffix
         ObjApp.Scalars.Item(prop_ID).Value("") = 2
-        ObjApp.Scalars.Item(prop_ID).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+        ObjApp.Scalars.Item(prop_ID).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         prop_ID = "NumPtsOnCrv" & strmSuffix
         ObjApp.Scalars.Item(prop_ID).Value("") = 24
-        ObjApp.Scalars.Item(prop_ID).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+        ObjApp.Scalars.Item(prop_ID).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
         prop_ID = "NumCurv" & strmSuffix
         ObjApp.Scalars.Item(prop_ID).Value("") = 5
-        ObjApp.Scalars.Item(prop_ID).Source = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+        ObjApp.Scalars.Item(prop_ID).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
         'Pressure Reference
         For i = 1 To id
@@ -2019,7 +2019,7 @@ Public Class CHtriFileConvertor
             If Pressure(i - 1, 0, strm_index) <> 0 Then
                 prop_ID = "PresRef" & strmSuffix
                 ObjApp.Arrays.Item(prop_ID).ValuesPureSI(i) = ToSI(Pressure(i - 1, 0, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_in2_2_Pa)
-                ObjApp.Arrays.Item(prop_ID).Source(i) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                ObjApp.Arrays.Item(prop_ID).Source(i) = ATVInterfacesVB.ATVDataSource.ATVUserInput
             End If
         Next
 
@@ -2036,7 +2036,7 @@ Public Class CHtriFileConvertor
                     ' match.
                     Dim index As Short = CShort((((i - 1) * 24) + j))
                     ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(Temperature(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_F_2_K)
-                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                 End If
             Next
         Next
@@ -2048,7 +2048,7 @@ Public Class CHtriFileConvertor
                     prop_ID = "DensLiq" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
                     ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(LiquidDensityAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_ft3_2_kg_m3)
-                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                 End If
             Next
         Next
@@ -2060,7 +2060,7 @@ Public Class CHtriFileConvertor
                     prop_ID = "SpHtLiq" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
                     ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(LiquidCpAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_lbF_2_J_kgK)
-                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                 End If
             Next
         Next
@@ -2072,7 +2072,7 @@ Public Class CHtriFileConvertor
                     prop_ID = "ViscLiq" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
                     ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(LiquidViscosityAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)
-                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                 End If
             Next
         Next
@@ -2084,7 +2084,7 @@ Public Class CHtriFileConvertor
                     prop_ID = "ThCoLiq" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
                     ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(LiquidThermalConductivityAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrftF_2_W_mK)
-                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                 End If
             Next
         Next
@@ -2096,7 +2096,7 @@ Public Class CHtriFileConvertor
                     prop_ID = "SuTeLiq" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
                     ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = LiquidSurfaceTensionAtPT(i - 1, j - 1, strm_index)
-                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                 End If
             Next
         Next
@@ -2109,7 +2109,7 @@ Public Class CHtriFileConvertor
                     prop_ID = "HtLdEnth" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
                     ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(EnthalpyAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_lb_2_J_kg)
-                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                 End If
             Next
         Next
@@ -2121,7 +2121,7 @@ Public Class CHtriFileConvertor
                     prop_ID = "VapFrc" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
                     ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = VaporWtFrac(i - 1, j - 1, strm_index)
-                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                 End If
             Next
         Next
@@ -2133,7 +2133,7 @@ Public Class CHtriFileConvertor
                     prop_ID = "DensVap" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
                     ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(VaporDensityAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_lb_ft3_2_kg_m3)
-                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                 End If
             Next
         Next
@@ -2145,7 +2145,7 @@ Public Class CHtriFileConvertor
                     prop_ID = "SpHtVap" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
                     ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(VaporCpAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_lbF_2_J_kgK)
-                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                 End If
             Next
         Next
@@ -2157,7 +2157,7 @@ Public Class CHtriFileConvertor
                     prop_ID = "ViscVap" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
                     ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(VaporViscosityAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_mPas_2_Pas)
-                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                 End If
             Next
         Next
@@ -2169,7 +2169,7 @@ Public Class CHtriFileConvertor
                     prop_ID = "ThCoVap" & strmSuffix
                     Dim index As Short = CShort((((i - 1) * 24) + j))
                     ObjApp.Arrays.Item(prop_ID).ValuesPureSI(index) = ToSI(VaporThermalConductivityAtPT(i - 1, j - 1, strm_index), ENUM_UNIT_CONVERT_TYPE.enum_Unit_Btu_hrftF_2_W_mK)
-                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.atvDataSourceInput
+                    ObjApp.Arrays.Item(prop_ID).Source(index) = ATVInterfacesVB.ATVDataSource.ATVUserInput
                 End If
             Next
         Next

@@ -68,14 +68,14 @@ Partial Public Class CStxFileConvertor
                     ' CStr formats the number using the current culture.
                     theApp.Arrays(FunName).szValuesPureSI(1) = CStr(obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                            VapBeltAreaIN, ENUM_UNIT_CONVERT_TYPE.enum_Unit_m2_2_m2))
-                    theApp.Arrays(FunName).Source(1) = ATVDataSource.atvDataSourceUser
+                    theApp.Arrays(FunName).Source(1) = ATVDataSource.ATVUserInput
                 End If
 
                 If VapBeltAreaOut <> 0.0 Then
                     FunName = "NozVapBltSlotAreaSS"
                     theApp.Arrays(FunName).szValuesPureSI(2) = CStr(obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                            VapBeltAreaOut, ENUM_UNIT_CONVERT_TYPE.enum_Unit_m2_2_m2))
-                    theApp.Arrays(FunName).Source(2) = ATVDataSource.atvDataSourceUser
+                    theApp.Arrays(FunName).Source(2) = ATVDataSource.ATVUserInput
                 End If
             End If
 
@@ -86,7 +86,7 @@ Partial Public Class CStxFileConvertor
                     ' 1.5 mm is stored as 0.0015 m.
                     theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                            TapeThk, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                    theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                    theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
                 End If
 
 
@@ -98,7 +98,7 @@ Partial Public Class CStxFileConvertor
                     theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert(
                                                             yTwist * (tod - 2 * thk) * 2, _
                                                             ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                    theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                    theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
                 End If
 
 
@@ -108,7 +108,7 @@ Partial Public Class CStxFileConvertor
                 FunName = "TubeModElast"
                 ' The elastic modulus is given in kPa, so 200000 kPa is stored as 2.0E8 Pa.
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert(tubmod, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
             '------------Hot Side Operating Conditions-----------------------------------
             If WT <> 0.0 Then
@@ -116,13 +116,13 @@ Partial Public Class CStxFileConvertor
                 ' 3600 kg/h is stored as 1 kg/s.
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        WT, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_h_2_kg_s)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
             FunName = "TempInHS"
             theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    TIN, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             ' The inlet temperature fills both TempInHS and TempLowHS, and the outlet fills
             ' TempOutHS and TempHighHS. The cold side below follows the same pattern. Example: 0
@@ -131,24 +131,24 @@ Partial Public Class CStxFileConvertor
             FunName = "TempLowHS"
             theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    TIN, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             FunName = "TempOutHS"
             theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    TOUT, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             FunName = "TempHighHS"
             theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    TOUT, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             If PP1 <> 0.0 Then
                 FunName = "PresOperInHS"
                 ' 500 kPa is stored as 500000 Pa.
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    PP1, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
@@ -156,7 +156,7 @@ Partial Public Class CStxFileConvertor
                 FunName = "EstPrDrHS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    PD, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
@@ -165,7 +165,7 @@ Partial Public Class CStxFileConvertor
             ' value passes through unchanged.
             theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    HOTFF, ENUM_UNIT_CONVERT_TYPE.enum_Unit_m2c_w_2_m2K_W)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             'Optional
             '------------Cold Side Operating Conditions-----------------------------------
@@ -173,34 +173,34 @@ Partial Public Class CStxFileConvertor
                 FunName = "FlRaCS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        WT_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_h_2_kg_s)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
             FunName = "TempInCS"
             theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    TIN_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             FunName = "TempLowCS"
             theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    TIN_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             FunName = "TempOutCS"
             theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    TOUT_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             FunName = "TempHighCS"
             theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    TOUT_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             If PP1_cld <> 0.0 Then
                 FunName = "PresOperInCS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    PP1_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
@@ -209,14 +209,14 @@ Partial Public Class CStxFileConvertor
                 FunName = "EstPrDrCS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    PD_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
             FunName = "FoulResCS"
             theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    CLDFF, ENUM_UNIT_CONVERT_TYPE.enum_Unit_m2c_w_2_m2K_W)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             '------------Enclosure Geoemtry-----------------------------------
 
@@ -224,7 +224,7 @@ Partial Public Class CStxFileConvertor
                 FunName = "ShlDiaMax"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        maxdia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
@@ -233,7 +233,7 @@ Partial Public Class CStxFileConvertor
                 FunName = "BafSpcCCMax"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        maxbp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
@@ -243,14 +243,14 @@ Partial Public Class CStxFileConvertor
                 ' tubel is already in metres, and this is an identity conversion.
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        tubel, ENUM_UNIT_CONVERT_TYPE.enum_Unit_m_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
             If tod <> 0.0 Then
                 FunName = "TubeOD"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    tod, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
@@ -258,7 +258,7 @@ Partial Public Class CStxFileConvertor
                 FunName = "TubeWallThk"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        thk, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
@@ -266,7 +266,7 @@ Partial Public Class CStxFileConvertor
                 FunName = "TubePitch"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        pitch, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
@@ -274,14 +274,14 @@ Partial Public Class CStxFileConvertor
                 FunName = "PresDsgnHS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        hotdp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
             If clddp <> 0.0 Then
                 FunName = "PresDsgnCS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        clddp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
             ' The corrosion allowances are written even when zero. The cold side comes from
@@ -289,26 +289,26 @@ Partial Public Class CStxFileConvertor
             FunName = "CorrCS"
             theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    dCorrCS, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             FunName = "CorrHS"
             theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    ca, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             '------------Spacing-----------------------------------
             If cbp <> 0.0 Then
                 FunName = "BafSpcCC"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        cbp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
             If ibp <> 0.0 Then
                 FunName = "BafSpcIn"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        ibp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
@@ -316,14 +316,14 @@ Partial Public Class CStxFileConvertor
                 FunName = "BafSpcOut"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        obp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
             If sid <> 0.0 Then
                 FunName = "ShlID"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        sid, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
@@ -331,7 +331,7 @@ Partial Public Class CStxFileConvertor
                 FunName = "ClrShlOTL"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        dsotl, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
@@ -339,32 +339,32 @@ Partial Public Class CStxFileConvertor
                 FunName = "KetlID"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        kdia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
             ' The design temperatures are always written, because zero °C is a valid input.
             FunName = "TempDsgnCS"
             theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    dTempDsgnCS, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             FunName = "TempDsgnHS"
             theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                    dTempDsgnHS, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
-            theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+            theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             If bsclr <> 0.0 Then
                 FunName = "ClrBafShl"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert(
                                            bsclr, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
             If tbclr <> 0.0 Then
                 FunName = "ClrBafTube"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert(
                                            tbclr, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
 
@@ -377,7 +377,7 @@ Partial Public Class CStxFileConvertor
                 FunName = "BafThk"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        bafthk, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
@@ -385,14 +385,14 @@ Partial Public Class CStxFileConvertor
                 FunName = "TubeOD"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        tod, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
             If finthk <> 0.0 Then
                 FunName = "TubeFinThk"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        finthk, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
@@ -401,7 +401,7 @@ Partial Public Class CStxFileConvertor
                 FunName = "TubeThCond"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        tubek, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
             If tubden <> 0.0 Then
@@ -410,7 +410,7 @@ Partial Public Class CStxFileConvertor
                 ' other values.
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        tubden, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
             '------------Nozzle----------------------
@@ -421,7 +421,7 @@ Partial Public Class CStxFileConvertor
                 FunName = "NozActualIDTS"
                 theApp.Arrays(FunName).szValuesPureSI(1) = CStr(obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        cidia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
-                theApp.Arrays(FunName).Source(1) = ATVDataSource.atvDataSourceUser
+                theApp.Arrays(FunName).Source(1) = ATVDataSource.ATVUserInput
             End If
 
 
@@ -429,21 +429,21 @@ Partial Public Class CStxFileConvertor
                 FunName = "NozActualIDTS"
                 theApp.Arrays(FunName).szValuesPureSI(2) = CStr(obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        codia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
-                theApp.Arrays(FunName).Source(2) = ATVDataSource.atvDataSourceUser
+                theApp.Arrays(FunName).Source(2) = ATVDataSource.ATVUserInput
             End If
 
             If sidia <> 0.0 Then
                 FunName = "NozActualIDSS"
                 theApp.Arrays(FunName).szValuesPureSI(1) = CStr(obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        sidia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
-                theApp.Arrays(FunName).Source(1) = ATVDataSource.atvDataSourceUser
+                theApp.Arrays(FunName).Source(1) = ATVDataSource.ATVUserInput
             End If
 
             If sodia <> 0.0 Then
                 FunName = "NozActualIDSS"
                 theApp.Arrays(FunName).szValuesPureSI(2) = CStr(obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                           sodia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
-                theApp.Arrays(FunName).Source(2) = ATVDataSource.atvDataSourceUser
+                theApp.Arrays(FunName).Source(2) = ATVDataSource.ATVUserInput
 
             End If
 
@@ -454,30 +454,30 @@ Partial Public Class CStxFileConvertor
                 FunName = "HTCSpecLiqHS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                                        HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
                 FunName = "HTCSpec2PhHS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                                        HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
                 FunName = "HtcSpecVapHS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                                        HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
             ' ho fills all three cold-side fields the same way that HI fills the hot-side fields.
             If ho <> 0.0 Then
                 FunName = "HTCSpecLiqCS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                                        ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
                 FunName = "HTCSpec2PhCS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                                        ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
                 FunName = "HTCSpecVapCS"
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                                        ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
             '------------Thickness------------------------
@@ -488,7 +488,7 @@ Partial Public Class CStxFileConvertor
 
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        TubesheetThk, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
             If TubesheetThk <> 0.0 Then
@@ -496,7 +496,7 @@ Partial Public Class CStxFileConvertor
 
                 theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                        TubesheetThk, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
-                theApp.Scalars(FunName).Source = ATVDataSource.atvDataSourceUser
+                theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
             '********************set Tee data to datasever*************************************************************************************
@@ -523,7 +523,7 @@ Partial Public Class CStxFileConvertor
                 FunName = "PresRefHS"
                 theApp.Arrays(FunName).szValuesPureSI(1) = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                             PP1, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
-                theApp.Arrays(FunName).Source(1) = ATVDataSource.atvDataSourceUser
+                theApp.Arrays(FunName).Source(1) = ATVDataSource.ATVUserInput
             End If
 
             If PP1_cld <> 0 Then
@@ -531,7 +531,7 @@ Partial Public Class CStxFileConvertor
                 FunName = "PresRefCS"
                 theApp.Arrays(FunName).szValuesPureSI(1) = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
                                             PP1_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
-                theApp.Arrays(FunName).Source(1) = ATVDataSource.atvDataSourceUser
+                theApp.Arrays(FunName).Source(1) = ATVDataSource.ATVUserInput
             End If
 
             ' FunName is cleared, so a failure in SaveApp reports the prefix with no field name.

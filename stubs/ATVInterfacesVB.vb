@@ -2,10 +2,5 @@
 Namespace ATVInterfacesVB
     Public Enum ATVDataSource
         ATVUserInput = 1
-        rwATVUserInput = 1
-        DS_UserInput = 1
-        atvDataSourceInput = 1
-        atvDataSourceUser = 1
-        eSS = 1
     End Enum
 End Namespace
