@@ -119,16 +119,16 @@ Public Class CHtriFileConvertor
 
     Dim unit_type As Short
     Dim j0 As String
-    Dim L As String
-    Dim k As String
-    Dim w As String
-    Dim C As String
-    Dim d As String
+    Dim job As String
+    Dim item As String
+    Dim casec As String
+    Dim hotname As String
+    Dim cldname As String
     Dim des As String
     Dim eng As String
     Dim HOTFF As Double
     Dim CLDFF As Double
-    Dim e As String
+    Dim tema As String
     Dim thk As Double
     Dim tubel As Double
     Dim minsp As Double
@@ -274,7 +274,7 @@ Public Class CHtriFileConvertor
     Private Dim String47 As String
     Private Dim String48 As String
     Private Dim ii As Short
-    Private Dim s_1 As String
+    Private Dim s_ver_1 As String
 
     Dim MaxInletSpan As Double
     Dim MaxOutletSpan As Double
@@ -839,7 +839,7 @@ Public Class CHtriFileConvertor
                         If s_ver_2 = "#Version 3.1" Then
                             .AppendNewLine("From : " & StiFileName & ", STX #Version 3.1.56")
                         Else
-                            If s_1 = "#Version 3.0.55" Then
+                            If s_ver_1 = "#Version 3.0.55" Then
                                 .AppendNewLine("From : " & StiFileName & ", STX #Version 3.1")
                             Else
                                 .AppendNewLine("From : " & StiFileName & "#Version 3.0.55")

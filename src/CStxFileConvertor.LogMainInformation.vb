@@ -20,7 +20,7 @@ Partial Public Class CStxFileConvertor
 
                 .AppendNewLine("BelneLia,File Converter For HTFS+ ,Date: " + Now())
 
-                ' Markers are tested from s_ver_4 down to s_1 and the first match wins, so when
+                ' Markers are tested from s_ver_4 down to s_ver_1 and the first match wins, so when
                 ' several are set the s_ver_4 label takes precedence. Each matched marker writes
                 ' the label shown in its branch, for example s_ver_2 equal to "#Version 3.1" logs
                 ' "3.1.56". When none match, "#Version 3.0.55" is written.
@@ -30,7 +30,7 @@ Partial Public Class CStxFileConvertor
                     .AppendNewLine("From : " + StiFileName + ", STX #Version 3.5.0")
                 ElseIf s_ver_2 = "#Version 3.1" Then
                     .AppendNewLine("From : " + StiFileName + ", STX #Version 3.1.56")
-                ElseIf s_1 = "#Version 3.0.55" Then
+                ElseIf s_ver_1 = "#Version 3.0.55" Then
                     .AppendNewLine("From : " + StiFileName + ", STX #Version 3.1")
                 Else
                     .AppendNewLine("From : " + StiFileName + "#Version 3.0.55")

@@ -34,15 +34,15 @@ Partial Public Class CStxFileConvertor
             ' would split a job number or description at its first comma.
             j0 = LineInput(intSti)
             msg = "Job number"
-            L = LineInput(intSti)
+            job = LineInput(intSti)
             msg = "Item number"
-            k = LineInput(intSti)
+            item = LineInput(intSti)
             msg = "Case description"
-            w = LineInput(intSti)
+            casec = LineInput(intSti)
             msg = "Hot fluid name"
-            C = LineInput(intSti)
+            hotname = LineInput(intSti)
             msg = "Cold fluid name"
-            d = LineInput(intSti)
+            cldname = LineInput(intSti)
 
             msg = "Rating, Design or Evaluation"
             des = LineInput(intSti)
@@ -77,7 +77,7 @@ Partial Public Class CStxFileConvertor
             If Left(des, 1) = "D" Then 'begin if des = Design
 
                 msg = "TEMA type, i.e., BEU, AFT, etc"
-                Input(intSti, e)
+                Input(intSti, tema)
                 msg = "Minimum shells in series"
                 Input(intSti, minss)
                 msg = "Minimum shells in parallel"
@@ -135,7 +135,7 @@ Partial Public Class CStxFileConvertor
             Else
 
                 msg = "TEMA type, i.e., BEU, AFT, etc"
-                Input(intSti, e)
+                Input(intSti, tema)
                 msg = "Minimum shells in series"
                 Input(intSti, minss)
                 msg = "Minimum shells in parallel"
@@ -440,10 +440,10 @@ Partial Public Class CStxFileConvertor
             'the following is added on 9/30/2016
             If Not EOF(intSti) Then 'the following lines are only available in certain versions
                 msg = "s_1"
-                Input(intSti, s_1)
+                Input(intSti, s_ver_1)
                 ' Exact, case-sensitive comparison. Any other text, including extra spaces, skips
                 ' the whole block and leaves these fields unchanged.
-                If s_1 = "#Version 3.0.55" Then
+                If s_ver_1 = "#Version 3.0.55" Then
 
                     msg = "Maximum span of a tube in the inlet baffle space"
                     Input(intSti, MaxInletSpan)
@@ -486,7 +486,7 @@ Partial Public Class CStxFileConvertor
                     msg = "Shroud the fins in a MTE? (Y or N)"
                     Input(intSti, ShroudFins)
 
-                End If 'if s_1 = "#Version 3.0.55" Then
+                End If 'if s_ver_1 = "#Version 3.0.55" Then
 
             End If 'If Not EOF(intSti) Then 'the following lines are only available in certain versions
             'end added on 9/30/2016

@@ -23,9 +23,8 @@ Partial Public Class CStxFileConvertor
         Dim DataCountTeeTS As Short = 0
         Dim theService As ATVService
         Dim theApp As ATVApp
-        ' The conversions are named In_2_SI. Each *_2_* enum names the unit of the source variable
-        ' and the SI unit stored.
-        Dim obj_Convert_In_2_SI_OUT_2_SI_2 As Object
+        ' Each *_2_* enum names the unit of the source variable and the SI unit stored.
+        Dim objUnitConvert As Object
 
         Try
             theService = New ATVService()
@@ -36,10 +35,10 @@ Partial Public Class CStxFileConvertor
 
             ' The converter is held as Object, so every UnitConvert call below is late-bound and
             ' checked only at run time.
-            obj_Convert_In_2_SI_OUT_2_SI_2 = New CUnitConvertor
+            objUnitConvert = New CUnitConvertor
 
             '---------Special Properties, assign values in SI units----------------------------------------------
-            k = Special_Code_No_Unit(theApp, obj_Convert_In_2_SI_OUT_2_SI_2, FunName, errorMsg)
+            k = Special_Code_No_Unit(theApp, objUnitConvert, FunName, errorMsg)
             If k = -1 Then
                 ' The helper's message is moved into FunName because the Catch block overwrites
                 ' errorMsg. The final text is therefore the fixed prefix followed by the helper's
@@ -50,7 +49,7 @@ Partial Public Class CStxFileConvertor
             ' This call must run before the tee steps below, because DataCountTeeSS and
             ' DataCountTeeTS are passed here and then used for sorting. On success its k becomes
             ' the function's return value.
-            k = Properties_Translate_SI(theApp, obj_Convert_In_2_SI_OUT_2_SI_2, FunName, errorMsg, DataCountTeeSS, DataCountTeeTS)
+            k = Properties_Translate_SI(theApp, objUnitConvert, FunName, errorMsg, DataCountTeeSS, DataCountTeeTS)
             If k = -1 Then
                 FunName = errorMsg
                 Throw New Exception
@@ -66,14 +65,14 @@ Partial Public Class CStxFileConvertor
                     FunName = "NozVapBltSlotAreaSS"
                     ' Slot 1 holds the inlet value and slot 2 the outlet value of the same array.
                     ' CStr formats the number using the current culture.
-                    theApp.Arrays(FunName).szValuesPureSI(1) = CStr(obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                    theApp.Arrays(FunName).szValuesPureSI(1) = CStr(objUnitConvert.UnitConvert( _
                                            VapBeltAreaIN, ENUM_UNIT_CONVERT_TYPE.enum_Unit_m2_2_m2))
                     theApp.Arrays(FunName).Source(1) = ATVDataSource.ATVUserInput
                 End If
 
                 If VapBeltAreaOut <> 0.0 Then
                     FunName = "NozVapBltSlotAreaSS"
-                    theApp.Arrays(FunName).szValuesPureSI(2) = CStr(obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                    theApp.Arrays(FunName).szValuesPureSI(2) = CStr(objUnitConvert.UnitConvert( _
                                            VapBeltAreaOut, ENUM_UNIT_CONVERT_TYPE.enum_Unit_m2_2_m2))
                     theApp.Arrays(FunName).Source(2) = ATVDataSource.ATVUserInput
                 End If
@@ -84,7 +83,7 @@ Partial Public Class CStxFileConvertor
                 If TapeThk <> 0.0 Then
                     FunName = "TwstTapeThk"
                     ' 1.5 mm is stored as 0.0015 m.
-                    theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                    theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                            TapeThk, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                     theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
                 End If
@@ -95,7 +94,7 @@ Partial Public Class CStxFileConvertor
                     ' tod - 2 * thk is the tube inside diameter, and the result is doubled.
                     ' Example: tod 25 mm, thk 2 mm, yTwist 3 gives 3 * 21 * 2 = 126 mm, stored as
                     ' 0.126 m. The guard only checks for nonzero inputs.
-                    theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert(
+                    theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert(
                                                             yTwist * (tod - 2 * thk) * 2, _
                                                             ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                     theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
@@ -107,20 +106,20 @@ Partial Public Class CStxFileConvertor
             If tubmod <> 0.0 Then
                 FunName = "TubeModElast"
                 ' The elastic modulus is given in kPa, so 200000 kPa is stored as 2.0E8 Pa.
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert(tubmod, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert(tubmod, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
             '------------Hot Side Operating Conditions-----------------------------------
             If WT <> 0.0 Then
                 FunName = "FlRaHS"
                 ' 3600 kg/h is stored as 1 kg/s.
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        WT, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_h_2_kg_s)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
             FunName = "TempInHS"
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+            theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    TIN, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
             theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -129,24 +128,24 @@ Partial Public Class CStxFileConvertor
             ' °C is stored as 273.15 K, which is why these writes need no zero guard to produce a
             ' valid Kelvin value.
             FunName = "TempLowHS"
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+            theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    TIN, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
             theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             FunName = "TempOutHS"
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+            theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    TOUT, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
             theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             FunName = "TempHighHS"
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+            theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    TOUT, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
             theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             If PP1 <> 0.0 Then
                 FunName = "PresOperInHS"
                 ' 500 kPa is stored as 500000 Pa.
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    PP1, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -154,7 +153,7 @@ Partial Public Class CStxFileConvertor
 
             If PD <> 0.0 Then
                 FunName = "EstPrDrHS"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    PD, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -163,7 +162,7 @@ Partial Public Class CStxFileConvertor
             FunName = "FoulResHS"
             ' This is written even when zero. m²·°C/W and m²·K/W are numerically equal, so the
             ' value passes through unchanged.
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+            theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    HOTFF, ENUM_UNIT_CONVERT_TYPE.enum_Unit_m2c_w_2_m2K_W)
             theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -171,34 +170,34 @@ Partial Public Class CStxFileConvertor
             '------------Cold Side Operating Conditions-----------------------------------
             If WT_cld <> 0.0 Then
                 FunName = "FlRaCS"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        WT_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_h_2_kg_s)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
             FunName = "TempInCS"
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+            theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    TIN_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
             theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             FunName = "TempLowCS"
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+            theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    TIN_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
             theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             FunName = "TempOutCS"
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+            theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    TOUT_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
             theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             FunName = "TempHighCS"
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+            theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    TOUT_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
             theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             If PP1_cld <> 0.0 Then
                 FunName = "PresOperInCS"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    PP1_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -207,14 +206,14 @@ Partial Public Class CStxFileConvertor
 
             If PD_cld <> 0.0 Then
                 FunName = "EstPrDrCS"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    PD_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
 
             FunName = "FoulResCS"
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+            theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    CLDFF, ENUM_UNIT_CONVERT_TYPE.enum_Unit_m2c_w_2_m2K_W)
             theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -222,7 +221,7 @@ Partial Public Class CStxFileConvertor
 
             If maxdia <> 0.0 Then
                 FunName = "ShlDiaMax"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        maxdia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -231,7 +230,7 @@ Partial Public Class CStxFileConvertor
 
             If maxbp <> 0.0 Then
                 FunName = "BafSpcCCMax"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        maxbp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -241,14 +240,14 @@ Partial Public Class CStxFileConvertor
             If tubel <> 0.0 Then
                 FunName = "TubeLng"
                 ' tubel is already in metres, and this is an identity conversion.
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        tubel, ENUM_UNIT_CONVERT_TYPE.enum_Unit_m_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
             If tod <> 0.0 Then
                 FunName = "TubeOD"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    tod, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -256,7 +255,7 @@ Partial Public Class CStxFileConvertor
 
             If thk <> 0.0 Then
                 FunName = "TubeWallThk"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        thk, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -264,7 +263,7 @@ Partial Public Class CStxFileConvertor
 
             If pitch <> 0.0 Then
                 FunName = "TubePitch"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        pitch, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -272,14 +271,14 @@ Partial Public Class CStxFileConvertor
 
             If hotdp <> 0.0 Then
                 FunName = "PresDsgnHS"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        hotdp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
             If clddp <> 0.0 Then
                 FunName = "PresDsgnCS"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        clddp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
@@ -287,26 +286,26 @@ Partial Public Class CStxFileConvertor
             ' The corrosion allowances are written even when zero. The cold side comes from
             ' dCorrCS and the hot side from ca.
             FunName = "CorrCS"
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+            theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    dCorrCS, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
             theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             FunName = "CorrHS"
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+            theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    ca, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
             theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             '------------Spacing-----------------------------------
             If cbp <> 0.0 Then
                 FunName = "BafSpcCC"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        cbp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
             If ibp <> 0.0 Then
                 FunName = "BafSpcIn"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        ibp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -314,14 +313,14 @@ Partial Public Class CStxFileConvertor
 
             If obp <> 0.0 Then
                 FunName = "BafSpcOut"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        obp, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
             If sid <> 0.0 Then
                 FunName = "ShlID"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        sid, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -329,7 +328,7 @@ Partial Public Class CStxFileConvertor
 
             If dsotl <> 0.0 Then
                 FunName = "ClrShlOTL"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        dsotl, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -337,32 +336,32 @@ Partial Public Class CStxFileConvertor
 
             If kdia <> 0.0 Then
                 FunName = "KetlID"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        kdia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             End If
             ' The design temperatures are always written, because zero °C is a valid input.
             FunName = "TempDsgnCS"
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+            theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    dTempDsgnCS, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
             theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             FunName = "TempDsgnHS"
-            theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+            theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                    dTempDsgnHS, ENUM_UNIT_CONVERT_TYPE.enum_Unit_C_2_K)
             theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
             If bsclr <> 0.0 Then
                 FunName = "ClrBafShl"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert(
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert(
                                            bsclr, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
             If tbclr <> 0.0 Then
                 FunName = "ClrBafTube"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert(
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert(
                                            tbclr, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
@@ -375,7 +374,7 @@ Partial Public Class CStxFileConvertor
 
             If bafthk <> 0.0 Then
                 FunName = "BafThk"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        bafthk, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -383,14 +382,14 @@ Partial Public Class CStxFileConvertor
 
             If tod <> 0.0 Then
                 FunName = "TubeOD"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        tod, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
 
             If finthk <> 0.0 Then
                 FunName = "TubeFinThk"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        finthk, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
 
@@ -399,7 +398,7 @@ Partial Public Class CStxFileConvertor
             If tubek <> 0.0 Then
                 ' W/(m·°C) and W/(m·K) are numerically equal.
                 FunName = "TubeThCond"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        tubek, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_mC_2_W_mK)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
@@ -408,7 +407,7 @@ Partial Public Class CStxFileConvertor
                 FunName = "TubeDensity"
                 ' This is an identity conversion, but it still goes through the converter like the
                 ' other values.
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        tubden, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kg_m3_2_kg_m3)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
@@ -419,7 +418,7 @@ Partial Public Class CStxFileConvertor
                 ' Slot 1 takes cidia and slot 2 takes codia. The shell-side array below uses sidia
                 ' and sodia in the same slots.
                 FunName = "NozActualIDTS"
-                theApp.Arrays(FunName).szValuesPureSI(1) = CStr(obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Arrays(FunName).szValuesPureSI(1) = CStr(objUnitConvert.UnitConvert( _
                                        cidia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
                 theApp.Arrays(FunName).Source(1) = ATVDataSource.ATVUserInput
             End If
@@ -427,21 +426,21 @@ Partial Public Class CStxFileConvertor
 
             If codia <> 0.0 Then
                 FunName = "NozActualIDTS"
-                theApp.Arrays(FunName).szValuesPureSI(2) = CStr(obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Arrays(FunName).szValuesPureSI(2) = CStr(objUnitConvert.UnitConvert( _
                                        codia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
                 theApp.Arrays(FunName).Source(2) = ATVDataSource.ATVUserInput
             End If
 
             If sidia <> 0.0 Then
                 FunName = "NozActualIDSS"
-                theApp.Arrays(FunName).szValuesPureSI(1) = CStr(obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Arrays(FunName).szValuesPureSI(1) = CStr(objUnitConvert.UnitConvert( _
                                        sidia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
                 theApp.Arrays(FunName).Source(1) = ATVDataSource.ATVUserInput
             End If
 
             If sodia <> 0.0 Then
                 FunName = "NozActualIDSS"
-                theApp.Arrays(FunName).szValuesPureSI(2) = CStr(obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Arrays(FunName).szValuesPureSI(2) = CStr(objUnitConvert.UnitConvert( _
                                           sodia, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m))
                 theApp.Arrays(FunName).Source(2) = ATVDataSource.ATVUserInput
 
@@ -452,30 +451,30 @@ Partial Public Class CStxFileConvertor
             If HI <> 0.0 Then
                 ' The single value HI fills the liquid, two-phase and vapour fields on this side.
                 FunName = "HTCSpecLiqHS"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                                        HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
                 FunName = "HTCSpec2PhHS"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                                        HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
                 FunName = "HtcSpecVapHS"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                                        HI, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
             ' ho fills all three cold-side fields the same way that HI fills the hot-side fields.
             If ho <> 0.0 Then
                 FunName = "HTCSpecLiqCS"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                                        ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
                 FunName = "HTCSpec2PhCS"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                                        ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
                 FunName = "HTCSpecVapCS"
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                                        ho, ENUM_UNIT_CONVERT_TYPE.enum_Unit_W_m2C_2_W_m2K)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
@@ -486,7 +485,7 @@ Partial Public Class CStxFileConvertor
                 ' The same TubesheetThk is written to both the front and rear tubesheet fields.
                 FunName = "TshFrThk"
 
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        TubesheetThk, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
@@ -494,7 +493,7 @@ Partial Public Class CStxFileConvertor
             If TubesheetThk <> 0.0 Then
                 FunName = "TshReThk"
 
-                theApp.Scalars(FunName).ValuePureSI = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Scalars(FunName).ValuePureSI = objUnitConvert.UnitConvert( _
                                        TubesheetThk, ENUM_UNIT_CONVERT_TYPE.enum_Unit_mm_2_m)
                 theApp.Scalars(FunName).Source = ATVDataSource.ATVUserInput
             End If
@@ -521,7 +520,7 @@ Partial Public Class CStxFileConvertor
                 ' PP1 feeds both PresOperInHS above and slot 1 here. The converted Double is
                 ' assigned to the string array without CStr.
                 FunName = "PresRefHS"
-                theApp.Arrays(FunName).szValuesPureSI(1) = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Arrays(FunName).szValuesPureSI(1) = objUnitConvert.UnitConvert( _
                                             PP1, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
                 theApp.Arrays(FunName).Source(1) = ATVDataSource.ATVUserInput
             End If
@@ -529,7 +528,7 @@ Partial Public Class CStxFileConvertor
             If PP1_cld <> 0 Then
                 ' PP1_cld feeds both PresOperInCS and slot 1 here, the same way as the hot side.
                 FunName = "PresRefCS"
-                theApp.Arrays(FunName).szValuesPureSI(1) = obj_Convert_In_2_SI_OUT_2_SI_2.UnitConvert( _
+                theApp.Arrays(FunName).szValuesPureSI(1) = objUnitConvert.UnitConvert( _
                                             PP1_cld, ENUM_UNIT_CONVERT_TYPE.enum_Unit_kpa_2_Pa)
                 theApp.Arrays(FunName).Source(1) = ATVDataSource.ATVUserInput
             End If
@@ -548,7 +547,7 @@ Partial Public Class CStxFileConvertor
             ' the application.
             theApp = Nothing
             theService = Nothing
-            obj_Convert_In_2_SI_OUT_2_SI_2 = Nothing
+            objUnitConvert = Nothing
         End Try
 
         Return k

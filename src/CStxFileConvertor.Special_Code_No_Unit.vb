@@ -14,8 +14,8 @@ Partial Public Class CStxFileConvertor
     ''' </summary>
     Private Function Special_Code_No_Unit(ByRef ObjApp As Object, ByRef objUnitConverter As Object, ByRef strHtfsVariableName As String, ByRef errorMsg As String) As Integer
 
-        Dim b, shellChar As String
-        Dim f As String
+        Dim frontChar, shellChar As String
+        Dim rearChar As String
 
         Special_Code_No_Unit = 0
 
@@ -121,14 +121,14 @@ Partial Public Class CStxFileConvertor
             ObjApp.Arrays(strHtfsVariableName).Source(3, 1) = 1
 
             strHtfsVariableName = "Heading"
-            ' k and L are joined into the text as they stand. A null or numeric value becomes part
+            ' item and job are joined into the text as they stand. A null or numeric value becomes part
             ' of the heading string.
-            ObjApp.Arrays(strHtfsVariableName).szValuesPureSI(4) = "Item No.:" & k & "     Your reference:"
+            ObjApp.Arrays(strHtfsVariableName).szValuesPureSI(4) = "Item No.:" & item & "     Your reference:"
             ObjApp.Arrays(strHtfsVariableName).Source(4, 1) = 1
 
 
             strHtfsVariableName = "Heading"
-            ObjApp.Arrays(strHtfsVariableName).szValuesPureSI(5) = "Date: " & String8 & "            Rev No.: " & String9 & "            Job No.:" & L
+            ObjApp.Arrays(strHtfsVariableName).szValuesPureSI(5) = "Date: " & String8 & "            Rev No.: " & String9 & "            Job No.:" & job
             ObjApp.Arrays(strHtfsVariableName).Source(5, 1) = 1
 
             strHtfsVariableName = "Remarks"
@@ -145,11 +145,11 @@ Partial Public Class CStxFileConvertor
 
 
             strHtfsVariableName = "FluidNamHS"
-            ObjApp.Scalars(strHtfsVariableName).ValuePureSI = C
+            ObjApp.Scalars(strHtfsVariableName).ValuePureSI = hotname
             ObjApp.Scalars(strHtfsVariableName).Source = 1
 
             strHtfsVariableName = "FluidNamCS"
-            ObjApp.Scalars(strHtfsVariableName).ValuePureSI = d
+            ObjApp.Scalars(strHtfsVariableName).ValuePureSI = cldname
             ObjApp.Scalars(strHtfsVariableName).Source = 1
 
             strHtfsVariableName = "VapFrcInHS"
@@ -327,27 +327,27 @@ Partial Public Class CStxFileConvertor
             End If
             ObjApp.Scalars(strHtfsVariableName).Source = 1
 
-            ' e is read as three letters: front head, shell, rear head. Left and Mid return an
-            ' empty string when e is shorter, so each missing letter falls to its Else default. An
-            ' empty e gives front 1, shell 2, rear 2.
-            b = Left(e, 1)
+            ' tema is read as three letters: front head, shell, rear head. Left and Mid return an
+            ' empty string when tema is shorter, so each missing letter falls to its Else default.
+            ' An empty tema gives front 1, shell 2, rear 2.
+            frontChar = Left(tema, 1)
             strHtfsVariableName = "HdFrType"
-            If b = "A" Then
+            If frontChar = "A" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 1
-            ElseIf b = "B" Then
+            ElseIf frontChar = "B" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 2
-            ElseIf b = "C" Then
+            ElseIf frontChar = "C" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 3
-            ElseIf b = "N" Then
+            ElseIf frontChar = "N" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 4
-            ElseIf b = "D" Then
+            ElseIf frontChar = "D" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 5
             Else
                 ObjApp.Scalars(strHtfsVariableName).Value = 1
             End If
             ObjApp.Scalars(strHtfsVariableName).Source = 1
 
-            shellChar = Mid(e, 2, 1)
+            shellChar = Mid(tema, 2, 1)
             strHtfsVariableName = "ShlType"
             If shellChar = "E" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 1
@@ -370,23 +370,23 @@ Partial Public Class CStxFileConvertor
             End If
             ObjApp.Scalars(strHtfsVariableName).Source = 1
 
-            f = Mid(e, 3, 1)
+            rearChar = Mid(tema, 3, 1)
             strHtfsVariableName = "HdReType"
-            If f = "L" Then
+            If rearChar = "L" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 1
-            ElseIf f = "M" Then
+            ElseIf rearChar = "M" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 2
-            ElseIf f = "N" Then
+            ElseIf rearChar = "N" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 3
-            ElseIf f = "P" Then
+            ElseIf rearChar = "P" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 4
-            ElseIf f = "S" Then
+            ElseIf rearChar = "S" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 5
-            ElseIf f = "T" Then
+            ElseIf rearChar = "T" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 6
-            ElseIf f = "U" Then
+            ElseIf rearChar = "U" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 7
-            ElseIf f = "W" Then
+            ElseIf rearChar = "W" Then
                 ObjApp.Scalars(strHtfsVariableName).Value = 8
             Else
                 ObjApp.Scalars(strHtfsVariableName).Value = 2

@@ -25,16 +25,16 @@ Partial Public Class CStxFileConvertor
 
     Private unit_type As Short
     Private j0 As String
-    Private L As String
-    Private k As String
-    Private w As String
-    Private C As String
-    Private d As String
+    Private job As String
+    Private item As String
+    Private casec As String
+    Private hotname As String
+    Private cldname As String
     Private des As String
     Private eng As String
     Private HOTFF As Double
     Private CLDFF As Double
-    Private e As String
+    Private tema As String
     Private thk As Double
     Private tubel As Double
     Private minsp As Double
@@ -179,7 +179,7 @@ Partial Public Class CStxFileConvertor
     Private String47 As String
     Private String48 As String
     Private ii As Short
-    Private s_1 As String
+    Private s_ver_1 As String
     Private MaxInletSpan As Double
     Private MaxOutletSpan As Double
     Private SpecZone1Incr As Double
