@@ -28,7 +28,6 @@ Partial Public Class CAcxFileConvertor
                 If Not (ObjApp.Arrays(TempKey).szValuesPureSI(j) < ObjApp.Arrays(TempKey).szValuesPureSI(j - 1)) Then
                     Exit For
                 End If
-                TempKey = "TempTS"
                 tempx = ObjApp.Arrays(TempKey).szValuesPureSI(j)
                 'swap elements
                 ObjApp.Arrays(TempKey).szValuesPureSI(j) = ObjApp.Arrays(TempKey).szValuesPureSI(j - 1)

@@ -7,7 +7,7 @@ Partial Public Class CAcxFileConvertor
     ''' one. With nNewPos=2 and n=3, points 3, 4 and 5 move to 2, 3 and 4, and point 5 becomes 0.
     ''' </summary>
     Public Function MoveOnePosition(ByRef ObjApp As Object, ByRef nNewPos As Short, ByRef n As Short) As Boolean
-        Dim ECode As Integer = Nothing, Str As String = Nothing, i As Short = Nothing
+        Dim ECode As Integer, Str As String, i As Short
 
         Try
 

@@ -20,7 +20,7 @@ Partial Public Class CAcxFileConvertor
             ' Fills the class member ATVService_Version_Number from the service before the app is
             ' loaded.
             ATVService_Version_Number = Ve.VersionPub
-            m_App = Ve.LoadNewApp("Acol", 1, 1)
+            m_App = Ve.LoadNewApp(g_ProgramName_ACX, 1, 1)
 
             Convertor = New CUnitConvertor()
             ' Special_Code runs before any curve data is written and may set errorMsg. A return of

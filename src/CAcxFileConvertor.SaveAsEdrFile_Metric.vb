@@ -32,7 +32,7 @@ Partial Public Class CAcxFileConvertor
             acol = New ATVService()
             ATVService_Version_Number = acol.VersionPub
 
-            ATVApp = acol.LoadNewApp("Acol", 1, 1)
+            ATVApp = acol.LoadNewApp(g_ProgramName_ACX, 1, 1)
 
             unit_conversion = New CUnitConvertor
 

@@ -29,7 +29,7 @@ Partial Public Class CAcxFileConvertor
             ' app fails.
             GlobalEDR.ATVService_Version_Number = objEDR.VersionPub
 
-            objApp = objEDR.LoadNewApp("Acol", 1, 1)
+            objApp = objEDR.LoadNewApp(g_ProgramName_ACX, 1, 1)
             ' objUnitConvert is declared As Object, so every UnitConvert call is resolved at run
             ' time under Option Strict Off. A bad argument shows up only as an exception, which
             ' ends in the Catch block.

@@ -136,14 +136,14 @@ Partial Public Class CAcxFileConvertor
 
     Private variable_place_holder As Short
 
-    Public Function AllFilesExist(ByRef StiFileName As String, ByRef errorMsg As String) As Boolean
+    Public Function AllFilesExist(ByRef AciFileName As String, ByRef errorMsg As String) As Boolean
 
 
         Dim Found As Boolean = False
         Dim file_position As Short
         Dim msg As String
 
-        m_filename_aci = StiFileName
+        m_filename_aci = AciFileName
         file_position = m_filename_aci.Length
         ' Swaps the last three characters for "hot", so the name must end in a three-letter
         ' extension: "job.aci" gives "job.hot". This runs before the Try, so a name shorter than
@@ -255,8 +255,8 @@ Partial Public Class CAcxFileConvertor
         Dim Temp As Double
         Dim Pres As Double
 
-        Temp = Temperature + 273.15
-        Pres = 100000.0 * Pressure
+        Temp = Temperature + g_Unit_C_2_K_Add
+        Pres = g_Unit_bar_2_Pa_Coef * Pressure
         ' Ideal-gas density P * MW / (Z * R * T) with R = 8.314 J/(mol K), divided by 1000 to give
         ' kg/m3. Pressure here is taken in bar.
         Density_Metric = 1.0 / 1000.0 * (Pres * MoleWeight) / (ZZ4 * 8.314 * Temp)
@@ -265,10 +265,10 @@ Partial Public Class CAcxFileConvertor
         Dim Temp As Double
         Dim Pres As Double
 
-        Temp = Temperature + 273.15
+        Temp = Temperature + g_Unit_C_2_K_Add
         ' Pressure here is taken in kPa. Example: 26.85 C (300 K), 100 kPa, MW 28.97, ZZ4 = 1
         ' gives about 1.161 kg/m3.
-        Pres = 1000.0 * Pressure
+        Pres = g_Unit_kpa_2_Pa_Coef * Pressure
         Density_SI = 1.0 / 1000.0 * (Pres * MoleWeight) / (ZZ4 * 8.314 * Temp)
     End Function
     Private Function Density_English(ByRef Temperature As Double, ByRef MoleWeight As Double, ByRef Pressure As Double) As Double

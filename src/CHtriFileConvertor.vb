@@ -415,7 +415,7 @@ Public Class CHtriFileConvertor
 
     ''' <summary>
     ''' Returns 0 on success and -1 on failure, with any text in errorMsg. A missing input file
-    ''' returns 0 with only errorMsg set, so callers must check errorMsg as well.
+    ''' returns -1 and says so in errorMsg.
     ''' </summary>
     Public Function GenerateEdrFile(ByRef HtriFileName As String, ByRef EdrFileName As String, ByRef errorMsg As String) As Integer
         Dim returnValue As Integer = 0
@@ -569,9 +569,7 @@ Public Class CHtriFileConvertor
 
             ' Kept for the log header written by LogMainInformation.
             ATVService_Version_Number = service1.VersionPub()
-            ObjApp = service1.LoadNewApp("Tasc", 1, 1)
-
-            Dim objConvert As New CUnitConvertor
+            ObjApp = service1.LoadNewApp(g_ProgramName_Tasc, 1, 1)
 
 
             saveCaseDetails(ObjApp, aspenId)
@@ -681,10 +679,9 @@ Public Class CHtriFileConvertor
             service1.StartUpMode = 2
 
             ATVService_Version_Number = service1.VersionPub()
-            ObjApp = service1.LoadNewApp("Tasc", 1, 1)
+            ObjApp = service1.LoadNewApp(g_ProgramName_Tasc, 1, 1)
 
-            Dim objConvert As New CUnitConvertor
-            m_objConvert = objConvert
+            m_objConvert = New CUnitConvertor
 
             saveCaseDetails(ObjApp, aspenId)
 
@@ -784,8 +781,8 @@ Public Class CHtriFileConvertor
     Private Function Density_SI(ByRef Temperature As Double, ByRef MoleWeight As Double, ByRef Pressure As Double, ByRef ZComp As Double) As Double
         Dim ReturnValue As Double
         Dim TempUnits As Double, PressureNow As Double, Cnst As Double
-        TempUnits = Temperature + 273.15
-        PressureNow = 1000.0# * Pressure
+        TempUnits = Temperature + g_Unit_C_2_K_Add
+        PressureNow = g_Unit_kpa_2_Pa_Coef * Pressure
         Cnst = ZComp
         ' A compressibility of zero or below is replaced by 1, the ideal-gas value, so the
         ' division never meets a zero Z.
@@ -823,7 +820,7 @@ Public Class CHtriFileConvertor
     ''' that depend on the data read. If m_objLogger is not set or lacks AppendNewLine, the Catch
     ''' returns False and any lines already written stay.
     ''' </summary>
-    Private Function LogMainInformation(ByRef StiFileName As String, ByRef EdrFileName As String) As Boolean
+    Private Function LogMainInformation(ByRef HtriFileName As String, ByRef EdrFileName As String) As Boolean
         Dim ReturnValue As Boolean = True
         Try
             With m_objLogger
@@ -831,18 +828,18 @@ Public Class CHtriFileConvertor
                 ' Version markers are checked newest first. The first marker that matches picks
                 ' the version label written after the file name.
                 If s_ver_4 = "#Version 3.5.0" Then
-                    .AppendNewLine("From : " & StiFileName & ", STX #Version 3.6")
+                    .AppendNewLine("From : " & HtriFileName & ", STX #Version 3.6")
                 Else
                     If s_ver_3 = "#Version 3.1.56" Then
-                        .AppendNewLine("From : " & StiFileName & ", STX #Version 3.5.0")
+                        .AppendNewLine("From : " & HtriFileName & ", STX #Version 3.5.0")
                     Else
                         If s_ver_2 = "#Version 3.1" Then
-                            .AppendNewLine("From : " & StiFileName & ", STX #Version 3.1.56")
+                            .AppendNewLine("From : " & HtriFileName & ", STX #Version 3.1.56")
                         Else
                             If s_ver_1 = "#Version 3.0.55" Then
-                                .AppendNewLine("From : " & StiFileName & ", STX #Version 3.1")
+                                .AppendNewLine("From : " & HtriFileName & ", STX #Version 3.1")
                             Else
-                                .AppendNewLine("From : " & StiFileName & "#Version 3.0.55")
+                                .AppendNewLine("From : " & HtriFileName & "#Version 3.0.55")
                             End If
                         End If
                     End If
@@ -1334,7 +1331,7 @@ Public Class CHtriFileConvertor
             childNode = xDoc.SelectSingleNode("/shellTubeExchangerDataSheet", m_nsManager)
             ' m_unit becomes 1 only when unitSet is exactly "SI". Every other value selects the
             ' English path in SaveAsEdrFile. A missing attribute throws here and ends the read.
-            If CType(childNode.getAttributeNode("unitSet"), Xml.XmlAttribute).Value = "SI" Then
+            If childNode.getAttributeNode("unitSet").Value = "SI" Then
                 m_unit = 1
             Else
                 m_unit = 2
@@ -1346,13 +1343,9 @@ Public Class CHtriFileConvertor
             Call readProcessDetails(xDoc)
             readFlag = "property tables"
 
-            ' strm_index is declared ByRef As Object, so the index travels in an Object variable.
-            ' Here 0 selects the cold table and 1 the hot one.
-            Dim tmpObject As Object
-            tmpObject = 0
-            Call readThermodynamicProps(xDoc, tmpObject)
-            tmpObject = 1
-            Call readThermodynamicProps(xDoc, tmpObject)
+            ' 0 selects the cold table and 1 the hot one.
+            Call readThermodynamicProps(xDoc, 0)
+            Call readThermodynamicProps(xDoc, 1)
             readFlag = "design data"
             aString = "/shellTubeExchangerDataSheet/eqHx:shellTubeHeatExchangerUnit"
             childNode = xDoc.SelectSingleNode(aString & "/eq:materialUtilityService/eq:materialUtilityServiceType", m_nsManager)

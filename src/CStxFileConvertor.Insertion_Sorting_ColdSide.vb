@@ -25,7 +25,6 @@ Partial Public Class CStxFileConvertor
                 ' The test is strictly less-than, so equal temperatures are never swapped and keep
                 ' their original order.
                 If ObjApp.Arrays(TempSource).szValuesPureSI(j) < ObjApp.Arrays(TempSource).szValuesPureSI(j - 1) Then
-                    TempSource = "TempCS"
                     szDum = ObjApp.Arrays(TempSource).szValuesPureSI(j)
                     ObjApp.Arrays(TempSource).szValuesPureSI(j) = ObjApp.Arrays(TempSource).szValuesPureSI(j - 1)
                     ' Source is set to 1 only at the two positions a swap touches. Rows that never

@@ -13,16 +13,16 @@ Partial Public Class CStxFileConvertor
 		Dim Temproot As String = "TempHS"
 		Dim i As Short
 		Dim j As Short
-		Dim nSilo As Short
+		Dim nCount As Short
 		Dim sTempArray As String
 
 		' nTempIndex is the number of points, read from index 1 up to it; with fewer than two
 		' points nothing is changed.
-		nSilo = nTempIndex
+		nCount = nTempIndex
 
 		' Example: 300, 350, 320 becomes 350, 300, 320 at i = 2, then 350, 320, 300 at i = 3,
 		' where the walk stops because 320 is not above 350.
-		For i = 2 To nSilo
+		For i = 2 To nCount
 			For j = i To 2 Step -1
 				' Needed because after a swap Temproot still names the last property table, so the
 				' next comparison would otherwise read the wrong array.
@@ -31,7 +31,6 @@ Partial Public Class CStxFileConvertor
 				If Not (ObjApp.Arrays(Temproot).szValuesPureSI(j) > ObjApp.Arrays(Temproot).szValuesPureSI(j - 1)) Then
 					Exit For
 				End If
-				Temproot = "TempHS"
 				sTempArray = ObjApp.Arrays(Temproot).szValuesPureSI(j)
 				ObjApp.Arrays(Temproot).szValuesPureSI(j) = ObjApp.Arrays(Temproot).szValuesPureSI(j - 1)
 				' Only swapped positions get the flag; points that never move keep their existing

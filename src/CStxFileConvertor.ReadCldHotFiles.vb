@@ -4,15 +4,6 @@ Imports ATVDataServer
 
 Partial Public Class CStxFileConvertor
 
-#Region "Parameters in .hot file"
-#End Region
-
-#Region "Parameters in .cld file"
-#End Region
-
-#Region "Calculated PressureOuts"
-#End Region
-
 	''' <summary>
 	''' Reads the .cld file into the _cld fields. It returns 0 on success and -1 on any failure.
 	''' Values read before a failure stay in their fields, so on -1 the fields may hold a mix of old

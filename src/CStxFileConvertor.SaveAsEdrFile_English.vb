@@ -44,7 +44,7 @@ Partial Public Class CStxFileConvertor
 
             ATVService_Version_Number = ATVSer.VersionPub
 
-            theApp = ATVSer.LoadNewApp("Tasc", 1, 1)
+            theApp = ATVSer.LoadNewApp(g_ProgramName_STX, 1, 1)
             CUNIT = New CUnitConvertor
 
             'app code

@@ -31,7 +31,7 @@ Partial Public Class CStxFileConvertor
             ' This stores the service version in a class-level field before the application is
             ' loaded.
             ATVService_Version_Number = theService.VersionPub
-            theApp = theService.LoadNewApp("Tasc", 1, 1)
+            theApp = theService.LoadNewApp(g_ProgramName_STX, 1, 1)
 
             ' The converter is held as Object, so every UnitConvert call below is late-bound and
             ' checked only at run time.

@@ -490,9 +490,9 @@ Partial Public Class CStxFileConvertor
         Dim den, T, P, Z As Double
         Dim R As Double = 8.314
 
-        T = Temperature + 273.15
+        T = Temperature + g_Unit_C_2_K_Add
         ' Pressure is taken in kPa; the factor 1000 gives Pa.
-        P = 1000 * Pressure
+        P = g_Unit_kpa_2_Pa_Coef * Pressure
         Z = ZComp
         If Z <= 0 Then Z = 1
 
