@@ -780,28 +780,28 @@ Public Class CHtriFileConvertor
     ''' </summary>
     Private Function Density_SI(ByRef Temperature As Double, ByRef MoleWeight As Double, ByRef Pressure As Double, ByRef ZComp As Double) As Double
         Dim ReturnValue As Double
-        Dim TempUnits As Double, PressureNow As Double, Cnst As Double
+        Dim TempUnits As Double, PressureNow As Double, Z As Double
         TempUnits = Temperature + g_Unit_C_2_K_Add
         PressureNow = g_Unit_kpa_2_Pa_Coef * Pressure
-        Cnst = ZComp
+        Z = ZComp
         ' A compressibility of zero or below is replaced by 1, the ideal-gas value, so the
         ' division never meets a zero Z.
-        If Cnst <= 0.0# Then Cnst = 1.0#
-        ReturnValue = 0.001 * (PressureNow * MoleWeight) / (Cnst * 8.314 * TempUnits)
+        If Z <= 0.0# Then Z = 1.0#
+        ReturnValue = 0.001 * (PressureNow * MoleWeight) / (Z * 8.314 * TempUnits)
         Return ReturnValue
     End Function
     Private Function Density_English(ByRef Temperature As Double, ByRef MoleWeight As Double, ByRef Pressure As Double, ByRef ZComp As Double) As Double
         Dim ReturnValue As Double
-        Dim TempUnits As Double, PressureNow As Double, Cnst As Double
+        Dim TempUnits As Double, PressureNow As Double, Z As Double
         ' Converts degrees F to kelvin, since (T - 32) * 5/9 + 273.15 = 0.5555556 * T + 255.3722.
         ' For 77 F that gives 298.15 K.
         TempUnits = 0.5555556 * Temperature + 255.3722
         ' Converts psi to Pa. 14.696 psi gives about 101325 Pa, so the same gas state gives the
         ' same density as Density_SI.
         PressureNow = 6894.8 * Pressure
-        Cnst = ZComp
-        If Cnst <= 0.0# Then Cnst = 1.0#
-        ReturnValue = 0.001 * (PressureNow * MoleWeight) / (Cnst * 8.314 * TempUnits)
+        Z = ZComp
+        If Z <= 0.0# Then Z = 1.0#
+        ReturnValue = 0.001 * (PressureNow * MoleWeight) / (Z * 8.314 * TempUnits)
         Return ReturnValue
     End Function
 
@@ -1977,13 +1977,13 @@ Public Class CHtriFileConvertor
     ''' that describe their layout.
     ''' </summary>
     Private Sub saveThermodynamicProps(ByRef ObjApp As ATVDataServer.ATVApp, ByRef strm_index As Short)
-        Dim i As Short, j As Short, id As Short
+        Dim i As Short, j As Short, nCurves As Short
         Dim prop_ID As String
         Dim strmSuffix As String
 
         ' These bounds must agree with NumCurv (5) and NumPtsOnCrv (24) written below. Only sets
         ' 1-5 and rows 1-24 of the 12 x 30 tables held in memory are passed on.
-        id = 5
+        nCurves = 5
         j = 24
         ' Index 0 writes the CS items and any other index the HS items. This matches the table
         ' choice made in readThermodynamicProps.
@@ -2007,7 +2007,7 @@ Public Class CHtriFileConvertor
         ObjApp.Scalars.Item(prop_ID).Source = ATVInterfacesVB.ATVDataSource.ATVUserInput
 
         'Pressure Reference
-        For i = 1 To id
+        For i = 1 To nCurves
             ' Each curve gets one reference pressure, taken from its first row only.
             If Pressure(i - 1, 0, strm_index) <> 0 Then
                 prop_ID = "PresRef" & strmSuffix
@@ -2017,7 +2017,7 @@ Public Class CHtriFileConvertor
         Next
 
         'Temperature
-        For i = 1 To id
+        For i = 1 To nCurves
             For j = 1 To 24
                 ' A zero entry is left unset in the target, so a value that really is 0 is never
                 ' written. This holds for every table below, vapor weight fraction included.
@@ -2035,7 +2035,7 @@ Public Class CHtriFileConvertor
         Next
 
         'Liq Density
-        For i = 1 To id
+        For i = 1 To nCurves
             For j = 1 To 24
                 If LiquidDensityAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "DensLiq" & strmSuffix
@@ -2047,7 +2047,7 @@ Public Class CHtriFileConvertor
         Next
 
         'Cpl
-        For i = 1 To id
+        For i = 1 To nCurves
             For j = 1 To 24
                 If LiquidCpAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "SpHtLiq" & strmSuffix
@@ -2059,7 +2059,7 @@ Public Class CHtriFileConvertor
         Next
 
         'liquid viscosity
-        For i = 1 To id
+        For i = 1 To nCurves
             For j = 1 To 24
                 If LiquidViscosityAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "ViscLiq" & strmSuffix
@@ -2071,7 +2071,7 @@ Public Class CHtriFileConvertor
         Next
 
         ' liquid thermal conductivity
-        For i = 1 To id
+        For i = 1 To nCurves
             For j = 1 To 24
                 If LiquidThermalConductivityAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "ThCoLiq" & strmSuffix
@@ -2083,7 +2083,7 @@ Public Class CHtriFileConvertor
         Next
 
         ' liquid surface tension
-        For i = 1 To id
+        For i = 1 To nCurves
             For j = 1 To 24
                 If LiquidSurfaceTensionAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "SuTeLiq" & strmSuffix
@@ -2095,7 +2095,7 @@ Public Class CHtriFileConvertor
         Next
 
         'Liquid Enthalpy
-        For i = 1 To id
+        For i = 1 To nCurves
             For j = 1 To 24
                 ' HtLdEnth is filled from EnthalpyAtPT, not from LiquidEnthalpyAtPT.
                 If EnthalpyAtPT(i - 1, j - 1, strm_index) <> 0 Then
@@ -2108,7 +2108,7 @@ Public Class CHtriFileConvertor
         Next
 
         'Vapor Wt Fraction
-        For i = 1 To id
+        For i = 1 To nCurves
             For j = 1 To 24
                 If VaporWtFrac(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "VapFrc" & strmSuffix
@@ -2120,7 +2120,7 @@ Public Class CHtriFileConvertor
         Next
 
         'Vapor Density
-        For i = 1 To id
+        For i = 1 To nCurves
             For j = 1 To 24
                 If VaporDensityAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "DensVap" & strmSuffix
@@ -2132,7 +2132,7 @@ Public Class CHtriFileConvertor
         Next
 
         'Vapor Cp
-        For i = 1 To id
+        For i = 1 To nCurves
             For j = 1 To 24
                 If VaporCpAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "SpHtVap" & strmSuffix
@@ -2144,7 +2144,7 @@ Public Class CHtriFileConvertor
         Next
 
         'Vapor Viscosity
-        For i = 1 To id
+        For i = 1 To nCurves
             For j = 1 To 24
                 If VaporViscosityAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "ViscVap" & strmSuffix
@@ -2156,7 +2156,7 @@ Public Class CHtriFileConvertor
         Next
 
         'Vapor Thermal conductivity
-        For i = 1 To id
+        For i = 1 To nCurves
             For j = 1 To 24
                 If VaporThermalConductivityAtPT(i - 1, j - 1, strm_index) <> 0 Then
                     prop_ID = "ThCoVap" & strmSuffix

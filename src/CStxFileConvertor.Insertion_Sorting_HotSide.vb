@@ -4,7 +4,6 @@ Option Explicit On
 Imports ATVDATASERVERLib
 Partial Public Class CStxFileConvertor
 
-	'This part of CStxFileConvertor contains the miscellaneous routines
 	Public Function Insertion_Sorting_HotSide(ByRef ObjApp As Object, ByRef nTempIndex As Short) As Boolean
 
 		'This Sub reads the hot side temperature values and sorts them in descending order,
