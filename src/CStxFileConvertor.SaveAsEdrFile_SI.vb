@@ -16,11 +16,11 @@ Partial Public Class CStxFileConvertor
         ' returns the k from Properties_Translate_SI and leaves errorMsg empty. FunName must be
         ' set before each write so the Catch block can report which field failed.
         Dim FunName As String = vbNullString
-        Dim i As Short = 0
-        Dim j As Short = 0
+        Dim ColdDelRowCount As Short = 0
+        Dim HotDelRowCount As Short = 0
         Dim k As Integer = 0
-        Dim DataCountTeeSS As Short = 0
-        Dim DataCountTeeTS As Short = 0
+        Dim HotArrayLast As Short = 0
+        Dim ColdArrayLast As Short = 0
         Dim theService As ATVService
         Dim theApp As ATVApp
         ' Each *_2_* enum names the unit of the source variable and the SI unit stored.
@@ -46,10 +46,10 @@ Partial Public Class CStxFileConvertor
                 FunName = errorMsg
                 Throw New Exception
             End If
-            ' This call must run before the tee steps below, because DataCountTeeSS and
-            ' DataCountTeeTS are passed here and then used for sorting. On success its k becomes
+            ' This call must run before the sorting steps below, because HotArrayLast and
+            ' ColdArrayLast are passed here and then used for sorting. On success its k becomes
             ' the function's return value.
-            k = Properties_Translate_SI(theApp, objUnitConvert, FunName, errorMsg, DataCountTeeSS, DataCountTeeTS)
+            k = Properties_Translate_SI(theApp, objUnitConvert, FunName, errorMsg, HotArrayLast, ColdArrayLast)
             If k = -1 Then
                 FunName = errorMsg
                 Throw New Exception
@@ -499,12 +499,12 @@ Partial Public Class CStxFileConvertor
             End If
 
             '********************set Tee data to datasever*************************************************************************************
-            Call Insertion_Sorting_HotSide(theApp, DataCountTeeSS)
-            Call Insertion_Sorting_ColdSide(theApp, DataCountTeeTS)
-            Call Delete_Repeated_Data_HotSide(theApp, DataCountTeeSS, j)
-            Call Delete_Repeated_Data_ColdSide(theApp, DataCountTeeTS, i)
-            Call ClearRedundantData_HotSide(theApp, j, DataCountTeeSS)
-            Call ClearRedundantData_ColdSide(theApp, i, DataCountTeeTS)
+            Call Insertion_Sorting_HotSide(theApp, HotArrayLast)
+            Call Insertion_Sorting_ColdSide(theApp, ColdArrayLast)
+            Call Delete_Repeated_Data_HotSide(theApp, HotArrayLast, HotDelRowCount)
+            Call Delete_Repeated_Data_ColdSide(theApp, ColdArrayLast, ColdDelRowCount)
+            Call ClearRedundantData_HotSide(theApp, HotDelRowCount, HotArrayLast)
+            Call ClearRedundantData_ColdSide(theApp, ColdDelRowCount, ColdArrayLast)
 
 
             ' These are set through Value rather than ValuePureSI, and their Source is not
